@@ -3,7 +3,6 @@ Imports System.Windows.Forms.TreeNodeCollection
 Imports System.Windows.Forms.TreeView
 Imports System.Windows.Forms.TreeViewCancelEventArgs
 Imports System.Windows.Forms.TreeViewEventArgs
-Imports System.Collections.IComparer
 Imports System.IO.DirectoryInfo
 Imports System.IO.Directory
 

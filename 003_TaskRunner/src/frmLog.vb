@@ -16,8 +16,8 @@ Public Class frmLog
 
     Protected Overrides Sub WndProc(ByRef msg As System.Windows.Forms.Message)
         Dim WM As Message
-        Dim DB As New TRUtils.modFunc.clsDB
-        Dim MISC As New TRUtils.modFunc.clsMisc
+        Dim DB As New modFunc.clsDB
+        Dim MISC As New modFunc.clsMisc
 
         Try
             If msg.Msg = 17 Then ' WM_QUERYENDSESSION: the user wants to shut down
@@ -52,8 +52,8 @@ Public Class frmLog
     End Sub
 
     Private Sub frmLog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim SR As New TRUtils.modFunc.clsSR
-        Dim MISC As New TRUtils.modFunc.clsMisc
+        Dim SR As New modFunc.clsSR
+        Dim MISC As New modFunc.clsMisc
         ' Tag is the key the position is stored under; the closing handler saves under the same
         ' key.
         SR.Restore(CStr(Me.Tag), Me)
@@ -64,8 +64,8 @@ Public Class frmLog
     End Sub
 
     Private Sub frmLog_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        Dim SR As New TRUtils.modFunc.clsSR
-        Dim MISC As New TRUtils.modFunc.clsMisc
+        Dim SR As New modFunc.clsSR
+        Dim MISC As New modFunc.clsMisc
         SR.Save(CStr(Me.Tag), Me)
         SR.Dispose()
         Me.Dispose()

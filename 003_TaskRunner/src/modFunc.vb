@@ -17,8 +17,8 @@ Partial Module modFunc
         Public Function GetRunTime(ByVal ht As Hashtable, _
                Optional ByVal datNext As DateTime = #5/10/1976#) As String
 
-            Dim clsDB As New clsDB(, sAppPath)
-            Dim clsFunc As New clsMisc(, sAppPath)
+            Dim clsDB As New clsDB(, sAPath)
+            Dim clsFunc As New clsMisc(, sAPath)
 
             Dim datNow As DateTime
             Dim strTemp As String

@@ -3,6 +3,8 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Xml.Linq;
+using VistaDB;
+using VistaDB.DDA;
 using Xunit;
 
 namespace TRInstall.Tests
@@ -37,6 +39,8 @@ namespace TRInstall.Tests
 			var psi = new ProcessStartInfo(fileName, args) { UseShellExecute = false };
 			psi.EnvironmentVariables["HOME"] = home;
 			psi.EnvironmentVariables["MONO_IOMAP"] = "all";
+			// Mono takes the migration tool's folder from its path only with '/', so it is named here.
+			psi.EnvironmentVariables["MONO_PATH"] = Path.Combine(inst, "DMW");
 			psi.EnvironmentVariables.Remove("XDG_CONFIG_HOME");
 			return Process.Start(psi);
 		}
@@ -73,6 +77,28 @@ namespace TRInstall.Tests
 				runner.Kill();
 				Assert.False(ended, "the warning box should wait for OK while TRunner runs");
 			}
+		}
+
+		[Fact]
+		public void InstallMigratesTheOldDatabase()
+		{
+			foreach (string f in new[] { "DataMigrationWizard.exe", "VistaDB.dll", "System.Data.SqlServerCe.dll", "System.Data.SQLite.dll", "System.Data.SQLite.dll.config" })
+				File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, f), Path.Combine(inst, "DMW", f));
+			IVistaDBDatabase db = VistaDBEngine.CreateDatabase(Path.Combine(inst, "TRunner.vdb"), null, 1033, false, "", 4);
+			IVistaDBTableSchema schema = db.NewTable("tblTS");
+			schema.AddColumn("ItmNm", VistaDBType.NVarChar, 50, 0);
+			db.CreateTable(schema);
+			using (IVistaDBTable t = db.OpenTable("tblTS", false, false)) { t.Insert(); t.Put(0, "Backup"); t.Post(); }
+			db.Close();
+
+			RunInstaller("/install /0 /0 /0 /0 \"" + inst + ";\"");
+
+			Assert.Equal(new[] { "TRunner.vdb3" }, Directory.GetFiles(inst).Select(Path.GetFileName));
+			Assert.Empty(Directory.GetDirectories(inst));
+			db = VistaDBEngine.OpenDatabase(Path.Combine(inst, "TRunner.vdb3"), null, 0);
+			using (IVistaDBTable t = db.OpenTable("tblTS", false, true))
+				Assert.Equal("Backup", t.Get(0).Value);
+			db.Close();
 		}
 
 		[Fact]

@@ -99,7 +99,7 @@ namespace AccessDataReader
 					string		strTblName	= Convert.ToString(row["TABLE_NAME"]);
 
 					if (callBack != null)
-						callBack(QueryTimePart + taskSize * (i - 1) / n, String.Format("Loading schema of table {0}",strTblName));
+						callBack(QueryTimePart + taskSize * i / n, String.Format("Loading schema of table {0}",strTblName));
 
 					TableStructure	tblSchema	= GetTableStructure(strTblName);
 					tblSchema.Description = Convert.ToString(row["DESCRIPTION"]);

@@ -83,6 +83,9 @@ namespace DataMigrationWizard
             // The view editor takes the tab control's place in Panel2. ShowObjectInfo shows one of
             // the two at a time.
             viewWnd = new ViewProperties(this);
+            viewWnd.txtNewName.TextChanged += txtNewName_TextChanged;
+            viewWnd.txtNewSql.TextChanged += txtNewSql_TextChanged;
+            viewWnd.txtNewDesc.TextChanged += txtNewDesc_TextChanged;
             viewWnd.Left = tabControl.Left;
             viewWnd.Top = tabControl.Top;
             viewWnd.Size = new Size(tabControl.Size.Width, tabControl.Size.Height);

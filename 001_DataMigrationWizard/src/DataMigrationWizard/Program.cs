@@ -17,7 +17,7 @@ namespace DataMigrationWizard {
 
 			bool silentMode = false;
 			bool unicode = false;
-			bool overrite = true;
+			bool overrite = false;
 			bool removeOLEHeaders = false;
 
 			string source = string.Empty;
@@ -31,8 +31,9 @@ namespace DataMigrationWizard {
 
 			try {
 				// An option's value is not consumed here. It is passed over on the next pass only
-				// because it lacks a leading '-' or '/'. A value that starts with either is read
-				// as an option, and an unknown option shows help and ends.
+				// because it lacks a leading '-' or '/'. A value that starts with '-' is read as an
+				// option, and an unknown option shows help and ends; one that starts with '/' and
+				// names no option is an absolute path and is passed over like any value.
 				for(int i = 0, count = args.Length; i < count; i++) {
 					string arg = args[i];
 					if(arg.Length >= 1) {
@@ -87,6 +88,7 @@ namespace DataMigrationWizard {
 									codePage = Int32.Parse(args[i + 1]);
                                     break;
 								default:
+									if(args[i][0] == '/') break;
 									ShowHelp();
 									return;
 							}

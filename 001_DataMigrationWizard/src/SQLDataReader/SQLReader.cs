@@ -234,14 +234,14 @@ namespace SQLDataReader {
 						// If increment was greater than 0 using the MAX value for increment calculating 
 						cmdGetColumnsInfo.CommandType = CommandType.Text;
 						// With COL_INCREMENT 1 and MAX 250, seed is "1" and inc "251". A
-						// non-positive value uses MIN: -1 and MIN -40 give "-39".
+						// non-positive value uses MIN: -1 and MIN -40 give "-41".
 						string agregatFunc = identInt > 0 ? "MAX" : "MIN";
 						// Executing a special query in order to get maximal or minimal value
 						cmdGetColumnsInfo.CommandText = "SELECT " + agregatFunc + '(' + QuoteIdentifier(name) + ") FROM " + DBStructure.TableStructure.GetFullTableName(schemaName, tblName);
 						object value = cmdGetColumnsInfo.ExecuteScalar();
 						// On an empty table the aggregate returns DBNull, which counts as 0.
 						int maxVal = ((value.GetType() == typeof(DBNull)) ? 0 : System.Convert.ToInt32(value));
-						inc = ((identInt <= 0) ? (maxVal - identInt).ToString() : (maxVal + identInt).ToString());
+						inc = (maxVal + identInt).ToString();
 					}
                     // Getting the description for the context column. 
 					string colDescription = null;

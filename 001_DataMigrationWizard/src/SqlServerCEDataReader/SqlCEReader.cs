@@ -163,8 +163,9 @@ namespace SqlServerCEDataReader
                 if (isAutoIncremental)
                 {
                     // identitySeed receives the AUTOINC_INCREMENT value, and identityIncremental
-                    // receives the value after the current extreme. Example: an increment of 1
-                    // with MAX 41 gives "42", and an empty table reads as 0 and gives "1".
+                    // receives the value one step past the current extreme. Example: an increment
+                    // of 1 with MAX 41 gives "42", -1 with MIN -40 gives "-41", and an empty table
+                    // reads as 0 and gives "1".
                     int seed = Convert.ToInt32(row["AUTOINC_INCREMENT"]);
                     identitySeed = seed.ToString();
                     string minormax = seed > 0 ? "MAX" : "MIN";
@@ -174,8 +175,7 @@ namespace SqlServerCEDataReader
                                       + tableName.Replace("]", "]]") + "]";
                     object retVal = commandColumns.ExecuteScalar();
                     int currentMinOrMax = (retVal.GetType() == typeof(DBNull)) ? 0 : Convert.ToInt32(retVal);
-                    identityIncremental =
-                        seed <= 0 ? Convert.ToString(currentMinOrMax - seed) : Convert.ToString(currentMinOrMax + seed);
+                    identityIncremental = Convert.ToString(currentMinOrMax + seed);
                 }
 
                 object vdescription = row["DESCRIPTION"];

@@ -46,9 +46,9 @@ namespace VistaDBReader
 
 		public void Close()
 		{
-			if (db != null && !db.IsClosed)
+			if (tbl != null && !tbl.IsClosed)
 			{
-				db.Close();
+				tbl.Close();
 			}
 		}
 

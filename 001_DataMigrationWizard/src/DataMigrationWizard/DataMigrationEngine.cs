@@ -109,6 +109,7 @@ namespace DataMigrationWizard
 		/// </summary>
 		public void LoadDatabaseStructure(ThreadCallBack callBack)
 		{
+			LoadError = null;
 			try
 			{
 				if (callBack != null) callBack(0, "Opening the source database...");

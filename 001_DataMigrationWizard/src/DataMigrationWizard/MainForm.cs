@@ -5,6 +5,7 @@ using System.Text;
 using System.Threading;
 using System.Windows.Forms;
 using DataMigrationWizard.Properties;
+using Extra;
 
 namespace DataMigrationWizard
 {
@@ -120,13 +121,21 @@ namespace DataMigrationWizard
 				CheckPageSettings();
 		}
 
-		/// <summary>Loads the engine's structures on a worker thread; callBack reports from there.</summary>
+		/// <summary>
+		/// Loads the engine's structures on a worker thread; callBack reports from there, and a failure
+		/// is shown in the error box.
+		/// </summary>
 		public void LoadDBSchema(ThreadCallBack callBack)
 		{
 			StructureLoaded = false;
 			CheckPageSettings();
 			DataMigrationEngine engine = Engine;
-			new Thread(() => engine.LoadDatabaseStructure(callBack)) { IsBackground = true }.Start();
+			new Thread(() =>
+			{
+				engine.LoadDatabaseStructure(callBack);
+				if (engine.LoadError != null)
+					BeginInvoke(new MethodInvoker(() => VistaDBErrorBox.Show(engine.LoadError, this, "Loading the database structure")));
+			}) { IsBackground = true }.Start();
 		}
 	}
 }

@@ -521,7 +521,7 @@ Public Class Actions
                             Next
                         Catch ex As Exception
                             misc.LogHndlr("ErrTrace.log", ex.Message & vbNewLine & ex.StackTrace)
-                            sErr = "Could not delete FTP destination folder. Details: " & ex.Message & vbNewLine
+                            sErr &= "Could not delete FTP destination folder. Details: " & ex.Message & vbNewLine
                         End Try
                     ElseIf sType = "Local Backup" Then
                         UpdtStatus("Deleting obsolete files...", tskNm)

@@ -207,7 +207,7 @@ Partial Public Class clsTS
                                 End If
                             End If
                         Catch ex As Exception
-                            myMisc.LogHndlr("TskSch.log", "Could send email for Task """ & sTskNm & """. Details: " & ex.Message)
+                            myMisc.LogHndlr("TskSch.log", "Could not send email for Task """ & sTskNm & """. Details: " & ex.Message)
                         End Try
 
                         Try
@@ -242,7 +242,7 @@ Partial Public Class clsTS
                                                 sMsg.Trim, "", "High", "", False)
                             End If
                         Catch ex As Exception
-                            myMisc.LogHndlr("TskSch.log", "Could send email for Task """ & sTskNm & """. Details: " & ex.Message)
+                            myMisc.LogHndlr("TskSch.log", "Could not send email for Task """ & sTskNm & """. Details: " & ex.Message)
                         End Try
 
                         Try

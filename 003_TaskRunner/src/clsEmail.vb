@@ -65,8 +65,8 @@ Class clsEmail
                         .AddAttachment(parsedAtch(i))
                     Next
                 End If
-                'Sets priority
-                If strPri = "Normal" Then
+                'Sets priority; the task editor offers "Medium" for the normal priority
+                If strPri = "Normal" Or strPri = "Medium" Then
                     .Priority = MailPriority.Normal
                 ElseIf strPri = "High" Then
                     .Priority = MailPriority.High

@@ -220,6 +220,10 @@ LAbort:
 
     End Sub
 
+    Private Sub ntfy_LinkClicked(ByVal sender As Object, ByVal sTag As String) Handles ntfy.LinkClicked
+        NtfyClick(sTag)
+    End Sub
+
     ''' <summary>
     ''' Task fail and complete tags open the task log, and a reminder tag does nothing. Any other
     ''' tag is treated as an email id for ReadEml.

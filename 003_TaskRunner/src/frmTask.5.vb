@@ -75,8 +75,9 @@ Partial Public Class frmTask
             If (bdType.Text = "FTP Download" Or bdType.Text = "FTP Delete") Then
                 For CX As Integer = 0 To (bdFltrs.Items.Count - 1)
                     ' InStr returns the match position, and any non-zero position counts as true.
-                    ' Create Date filters are refused for FTP Download and FTP Delete.
-                    If InStr(bdFltrs.Items(CX), "Create Date") Then
+                    ' Created date filters (written lowercase by frmFltr) are refused for FTP
+                    ' Download and FTP Delete.
+                    If InStr(bdFltrs.Items(CX), "created date") Then
                         MsgBox("You can't have Create Date filters on an " & bdType.Text & " filter.", MsgBoxStyle.Exclamation)
                         tabMain.SelectedIndex = 1
                         bdFRmv.Focus()
@@ -388,7 +389,7 @@ Partial Public Class frmTask
             tabMain.SelectedIndex = 1
             scTDF.Focus()
             Return Nothing
-        ElseIf scDF.Checked And scMove.Text = "Folder..." And Not Directory.Exists(scFldr.Text.Trim) Then
+        ElseIf scDF.Checked And scMove.Text = "Move files to:" And Not Directory.Exists(scFldr.Text.Trim) Then
             MsgBox("The folder you have entered does not exist.", MsgBoxStyle.Exclamation)
             tabMain.SelectedIndex = 1
             scFldr.Focus()

@@ -100,7 +100,7 @@ Partial Module modFunc
                                 Else
                                     ' A declined run-once task is retired as 'Never' instead of
                                     ' being rescheduled.
-                                    If dt.Rows(i).Item(1) = "Run Once." Then
+                                    If CStr(dt.Rows(i).Item(2)).EndsWith("Run Once") Then
                                         conDb.RunSQL("UPDATE tblTS SET NextRun='Never' WHERE LOWER(ItmNm)='" & LCase(Replace(dt.Rows(i).Item(0), "'", "''")) & "'", True)
                                     Else
                                         ' The missed time dtTm is passed on, unlike the queued

@@ -1,0 +1,115 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+
+''' <summary>
+''' Tasks saved and queued as the Task Scheduler's Run command does, and run by the program's own
+''' TaskSch and TaskHndlr threads.
+''' </summary>
+Public Module Tasks
+
+    Public Function NewTask(ByVal sName As String, ByVal sAct As String, ByVal ParamArray kv() As Object) As Hashtable
+        Dim ht As New Hashtable From {{"txtName.Text", sName}, {"cboAct.Text", sAct}, {"cboSch.Text", "On Demand"}, {"cboPri.Text", "Normal"}}
+        For i As Integer = 0 To kv.Length - 1 Step 2
+            ht(kv(i)) = kv(i + 1)
+        Next
+        Return ht
+    End Function
+
+    ''' <summary>Saves the task, queues it "manually." and waits (at most 60 s) until it is handled.</summary>
+    Public Sub RunOnDemand(ByVal ht As Hashtable)
+        Dim db As New clsDB, ts As New clsTS
+        Dim sName As String = ht("txtName.Text")
+        db.ReSer(ht, "Tsk(" & sName & ")", "Objs")
+        db.RunSQL("DELETE FROM tblTS WHERE ItmNm='" & sName & "'", True)
+        db.RunSQL("INSERT INTO tblTS (ItmNm,ItmAct,SchTyp,NextRun,LastRun,Status) VALUES('" & sName & "','" & ht("cboAct.Text") & "','Run On Demand','On Demand','','')", True)
+        db.RunSQL("UPDATE tblTS SET NextRun='" & ts.GetRunTime(ht, #5/10/1976#) & "', Status='Queued.' WHERE LOWER(ItmNm)='" & LCase(sName) & "'", True)
+        ts.AddTask(sName, ht("cboAct.Text"), "manually.", ht("chkWait.Checked"))
+        If thrSch Is Nothing Then thrSch = New BGWThread(AddressOf ts.TaskSch) : thrSch.Start()
+        If thrTH Is Nothing Then thrTH = New BGWThread(AddressOf ts.TaskHndlr) : thrTH.Start()
+        WaitFor(Function() dtTasks.Rows.Count = 0 AndAlso thrTH Is Nothing)
+    End Sub
+
+    Public Sub WaitFor(ByVal cond As Func(Of Boolean))
+        Dim until As Date = Now.AddSeconds(60)
+        Do Until cond()
+            If Now > until Then Throw New TimeoutException()
+            Thread.Sleep(50)
+        Loop
+    End Sub
+
+    Public Function TaskRow(ByVal sName As String) As DataRow
+        Dim db As New clsDB
+        Return CType(db.RunSQL("SELECT * FROM tblTS WHERE ItmNm='" & sName & "'", False), DataTable).Rows(0)
+    End Function
+
+    Public Function LogText(ByVal sLog As String) As String
+        Dim sFile As String = sDPath & "/logs/" & sLog
+        Return If(File.Exists(sFile), File.ReadAllText(sFile), "")
+    End Function
+
+    ''' <summary>Options as the Options form saves them, with the SMTP server on this machine.</summary>
+    Public Sub SaveMailOptions(ByVal iPort As Integer)
+        Dim db As New clsDB
+        db.ReSer(New Hashtable From {{"txtSMTP.Text", "127.0.0.1"}, {"txtPort.Text", CStr(iPort)}, {"txtRply.Text", "runner@example.test"}, {"chkAuth.Checked", False}, {"nudLog.Text", "512"}}, "Options", "Objs")
+    End Sub
+
+    Public Sub ClearOptions()
+        Dim db As New clsDB
+        db.RunSQL("DELETE FROM tblObjs WHERE ObjNm='Options'", True)
+    End Sub
+End Module
+
+''' <summary>A scripted SMTP server on 127.0.0.1 that takes one message and keeps its text.</summary>
+Public Class SmtpPeer : Implements IDisposable
+    Private ReadOnly listener As New TcpListener(IPAddress.Loopback, 0)
+    Private ReadOnly worker As Thread
+    Public Message As String
+
+    Public Sub New()
+        listener.Start()
+        worker = New Thread(AddressOf Serve) With {.IsBackground = True}
+        worker.Start()
+    End Sub
+
+    Public ReadOnly Property Port As Integer
+        Get
+            Return CType(listener.LocalEndpoint, IPEndPoint).Port
+        End Get
+    End Property
+
+    Private Sub Serve()
+        Try
+            Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
+                client.ReceiveTimeout = 20000
+                Dim reader As New StreamReader(stream), writer As New StreamWriter(stream) With {.AutoFlush = True, .NewLine = vbCrLf}
+                writer.WriteLine("220 peer ready")
+                Do
+                    Dim sLine As String = reader.ReadLine()
+                    If sLine Is Nothing Then Exit Do
+                    If sLine.StartsWith("DATA") Then
+                        writer.WriteLine("354 go on")
+                        Dim body As New Text.StringBuilder
+                        Do
+                            sLine = reader.ReadLine()
+                            If sLine = "." Then Exit Do
+                            body.AppendLine(sLine)
+                        Loop
+                        Message = body.ToString()
+                        writer.WriteLine("250 queued")
+                    ElseIf sLine.StartsWith("QUIT") Then
+                        writer.WriteLine("221 bye")
+                        Exit Do
+                    Else
+                        writer.WriteLine("250 ok")
+                    End If
+                Loop
+            End Using
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        listener.Stop()
+    End Sub
+End Class

@@ -63,11 +63,17 @@ Namespace Org.Mentalis.Security.Ssl
         End Property
 
         ''' <summary>
-        ''' Connects and negotiates TLS, verifying the server's certificate against the common name.
+        ''' Connects and negotiates TLS, verifying the server's certificate against the common name;
+        ''' a validation callback set in ServicePointManager decides instead, where there is one.
         ''' </summary>
         Public Sub Connect(ByVal sHost As String, ByVal iPort As Integer)
             tcp.Connect(sHost, iPort)
-            Dim ssl As New SslStream(tcp.GetStream(), False)
+            Dim ssl As New SslStream(tcp.GetStream(), False, Function(sender, cert, chain, errors)
+                                                                 If Net.ServicePointManager.ServerCertificateValidationCallback IsNot Nothing Then
+                                                                     Return Net.ServicePointManager.ServerCertificateValidationCallback(sender, cert, chain, errors)
+                                                                 End If
+                                                                 Return errors = SslPolicyErrors.None
+                                                             End Function)
             ssl.ReadTimeout = tcp.ReceiveTimeout
             ssl.AuthenticateAsClient(opts.CommonName, Nothing, SslProtocols.Tls12 Or SslProtocols.Tls11 Or SslProtocols.Tls, True)
             stream = New SecureNetworkStream(ssl, tcp.GetStream())

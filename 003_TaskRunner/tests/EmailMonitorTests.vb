@@ -1,0 +1,80 @@
+Imports System.Net
+Imports System.Security.Cryptography.X509Certificates
+
+''' <summary>The Email Monitor: accounts added through the account form, checks against scripted servers.</summary>
+Public Class EmailMonitorTests
+
+    Public Sub New()
+        AppData.Load()
+        Dim db As New clsDB
+        db.RunSQL("DELETE FROM tblEM", True)
+        db.RunSQL("DELETE FROM tblEmls", True)
+    End Sub
+
+    ''' <summary>Fills and saves the account form; the form checks names against the monitor's list.</summary>
+    Private Shared Sub AddAccount(ByVal sName As String, ByVal sType As String, ByVal iPort As Integer, Optional ByVal bSSL As Boolean = False, Optional ByVal sPass As String = "secret")
+        myEml = New frmEml
+        myEml.ItemRefresh(Nothing)
+        Dim frm As New frmAcct
+        frm.Show()
+        frm.txtName.Text = sName : frm.cboType.Text = sType : frm.chkSSL.Checked = bSSL
+        frm.txtSvr.Text = "127.0.0.1" : frm.txtPort.Text = CStr(iPort)
+        frm.txtUser.Text = "me" : frm.txtPass.Text = sPass : frm.chkWav.Checked = False
+        frm.btnOK.PerformClick()
+        myEml.Dispose()
+        myEml = Nothing
+    End Sub
+
+    Private Shared Function Line(ByVal sName As String) As DataRow
+        Dim db As New clsDB
+        Return CType(db.RunSQL("SELECT * FROM tblEM WHERE ItmNm='" & sName & "'", False), DataTable).Rows(0)
+    End Function
+
+    <Fact>
+    Public Sub PopCheckCountsOnlyIdsNotSeenBefore()
+        Using peer As New MailPeer(False, Nothing, {"a1", "b2"}, {"a1", "b2", "c3"})
+            AddAccount("Home", "POP", peer.Port)
+            Dim em As New clsEM
+            em.CheckEmail()
+            Assert.Equal("Home - 2 new message(s)", Line("Home")("Display"))
+            em.CheckEmail()
+            Assert.Equal("Home - 1 new message(s)", Line("Home")("Display"))
+            Assert.Equal("0", Line("Home")("ActImg"))
+        End Using
+        Dim frm As New frmEml
+        frm.ItemRefresh(Nothing)
+        Assert.Equal("Home - 1 new message(s)", frm.lvwEml.Items(0).Text)
+        Assert.Equal(0, frm.lvwEml.Items(0).ImageIndex)
+    End Sub
+
+    <Fact>
+    Public Sub PopOverSslAndImapAreChecked()
+        Dim cert As X509Certificate2 = MailPeer.MakeCertificate()
+        ServicePointManager.ServerCertificateValidationCallback = Function(s, c, ch, e) c.GetCertHashString() = cert.GetCertHashString()
+        Try
+            Using pop As New MailPeer(False, cert, {"x1", "x2"}), imap As New MailPeer(True, Nothing, {"5", "6", "9"})
+                AddAccount("Secure", "POP", pop.Port, True)
+                AddAccount("Imap", "IMAP", imap.Port)
+                Dim em As New clsEM
+                em.CheckEmail()
+                Assert.Equal("Secure - 2 new message(s)", Line("Secure")("Display"))
+                Assert.Equal("Imap - 3 new message(s)", Line("Imap")("Display"))
+            End Using
+        Finally
+            ServicePointManager.ServerCertificateValidationCallback = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RefusedLoginShowsAndTheNextAccountIsStillChecked()
+        Using bad As New MailPeer(False, Nothing, {"q"}), good As New MailPeer(False, Nothing, {"r"})
+            AddAccount("Bad", "POP", bad.Port, sPass:="wrong")
+            AddAccount("Good", "POP", good.Port)
+            Dim em As New clsEM
+            em.CheckEmail()
+            Assert.StartsWith("Bad - Error: Login failed", CStr(Line("Bad")("Display")))
+            Assert.Contains("Account ""Bad"": Login failed", LogText("EmlErr.log"))
+            Assert.Equal("Good - 1 new message(s)", Line("Good")("Display"))
+        End Using
+    End Sub
+End Class

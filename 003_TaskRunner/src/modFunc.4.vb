@@ -106,8 +106,16 @@ Partial Module modFunc
             GC.WaitForPendingFinalizers()
         End Sub
 
+        ''' <summary>
+        ''' Opens the address in the user's browser: the registered one on Windows, the one
+        ''' xdg-open starts elsewhere.
+        ''' </summary>
         Public Sub OpenBrowser(ByVal sUrl As String)
-            Process.Start(sUrl)
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                Process.Start(New ProcessStartInfo("xdg-open", sUrl) With {.UseShellExecute = False})
+            Else
+                Process.Start(sUrl)
+            End If
         End Sub
 
         Public Sub PlayWave(ByVal sPath As String)

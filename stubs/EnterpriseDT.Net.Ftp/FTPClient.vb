@@ -105,6 +105,7 @@ Namespace EnterpriseDT.Net.Ftp
         End Sub
 
         Public Sub CdUp()
+            client.Config.SanitizeTraversal = False
             client.SetWorkingDirectory("..")
         End Sub
 

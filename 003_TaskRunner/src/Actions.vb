@@ -1655,9 +1655,9 @@ Public Class Actions
                                         File.Delete(fl)
                                     End If
                                 ElseIf act("scMove.Text") = "Move files to:" Then
-                                    ' Trimming both kinds of slash means exactly one "\" is added,
-                                    ' whichever way the folder was typed.
-                                    sDf = act("scFldr.Text").Trim("\").Trim("/") & "\" & Path.GetFileName(fl)
+                                    ' Trimming both kinds of trailing slash means exactly one "\" is
+                                    ' added, whichever way the folder was typed.
+                                    sDf = act("scFldr.Text").TrimEnd("\").TrimEnd("/") & "\" & Path.GetFileName(fl)
                                     ' File.Move does not overwrite, so a file with the same name
                                     ' in the target folder is removed first.
                                     If File.Exists(sDf) Then

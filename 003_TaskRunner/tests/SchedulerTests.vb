@@ -1,3 +1,5 @@
+Imports System.Windows.Forms
+
 ''' <summary>The Task Scheduler's run engine: next run times, the queue and the start-up check.</summary>
 Public Class SchedulerTests
 
@@ -110,5 +112,24 @@ Public Class SchedulerTests
         Assert.Contains("The Task: ""Missed"" was started by TaskRunner.", LogText("TskSch.log"))
         db.RunSQL("DELETE FROM tblTS WHERE ItmNm IN ('Missed','Once')", True)
         ClearOptions()
+    End Sub
+    <Fact>
+    Public Sub ListSortIsKeptAndDatesSortAsDates()
+        Dim sr As New clsSR
+        Dim frm As New frmSch
+        frm.lvwSch.ListViewItemSorter = New clsSort With {.Column = 3, .SortType = CompType.csDate, .AltSort = True}
+        sr.Save("TS", frm)
+        Dim frm2 As New frmSch
+        sr.Restore("TS", frm2)
+        Dim kept As clsSort = frm2.lvwSch.ListViewItemSorter
+        Assert.Equal({3, CompType.csDate, True}, New Object() {kept.Column, kept.SortType, kept.AltSort})
+
+        Dim items As ListViewItem() = {New ListViewItem({"soon", "", "", Fmt(Now.AddDays(1))}), New ListViewItem({"later", "", "", Fmt(Now.AddDays(40))}),
+                                        New ListViewItem({"demand", "", "", "On Demand"}), New ListViewItem({"past", "", "", Fmt(Now.AddDays(-300))})}
+        Array.Sort(items, Function(a, b) kept.Compare(a, b))
+        Assert.Equal({"demand", "later", "soon", "past"}, items.Select(Function(i) i.Text))
+        kept.SortType = CompType.csString : kept.AltSort = False
+        Array.Sort(items, Function(a, b) kept.Compare(a, b))
+        Assert.Equal("On Demand", items(items.Length - 1).SubItems(3).Text)
     End Sub
 End Class

@@ -4,23 +4,17 @@ Imports System.Net.Sockets
 Imports System.Security.Cryptography.X509Certificates
 Imports System.Threading
 
-''' <summary>
-''' A scripted mail server on 127.0.0.1: each connection gets the next list of message ids; a
-''' password other than "secret" is refused. POP3 (optionally over TLS) or IMAP.
-''' </summary>
-Public Class MailPeer : Implements IDisposable
-    Private ReadOnly listener As New TcpListener(IPAddress.Loopback, 0)
-    Private ReadOnly idLists As Queue(Of String())
-    Private ReadOnly imap As Boolean
-    Private ReadOnly cert As X509Certificate2
+''' <summary>A scripted server on 127.0.0.1 and a free port; Serve runs on its own thread.</summary>
+Public MustInherit Class LoopbackPeer : Implements IDisposable
+    Protected ReadOnly listener As New TcpListener(IPAddress.Loopback, 0)
 
-    Public Sub New(ByVal bImap As Boolean, ByVal certificate As X509Certificate2, ByVal ParamArray lists()() As String)
-        imap = bImap : cert = certificate
-        idLists = New Queue(Of String())(lists)
+    Protected Sub StartServing()
         listener.Start()
         Dim t As New Thread(AddressOf Serve) With {.IsBackground = True}
         t.Start()
     End Sub
+
+    Protected MustOverride Sub Serve()
 
     Public ReadOnly Property Port As Integer
         Get
@@ -28,7 +22,67 @@ Public Class MailPeer : Implements IDisposable
         End Get
     End Property
 
-    Private Sub Serve()
+    Public Sub Dispose() Implements IDisposable.Dispose
+        listener.Stop()
+    End Sub
+End Class
+
+''' <summary>A scripted SMTP server that takes one message and keeps its text.</summary>
+Public Class SmtpPeer : Inherits LoopbackPeer
+    Public Message As String
+
+    Public Sub New()
+        StartServing()
+    End Sub
+
+    Protected Overrides Sub Serve()
+        Try
+            Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
+                client.ReceiveTimeout = 20000
+                Dim reader As New StreamReader(stream), writer As New StreamWriter(stream) With {.AutoFlush = True, .NewLine = vbCrLf}
+                writer.WriteLine("220 peer ready")
+                Do
+                    Dim sLine As String = reader.ReadLine()
+                    If sLine Is Nothing Then Exit Do
+                    If sLine.StartsWith("DATA") Then
+                        writer.WriteLine("354 go on")
+                        Dim body As New Text.StringBuilder
+                        Do
+                            sLine = reader.ReadLine()
+                            If sLine = "." Then Exit Do
+                            body.AppendLine(sLine)
+                        Loop
+                        Message = body.ToString()
+                        writer.WriteLine("250 queued")
+                    ElseIf sLine.StartsWith("QUIT") Then
+                        writer.WriteLine("221 bye")
+                        Exit Do
+                    Else
+                        writer.WriteLine("250 ok")
+                    End If
+                Loop
+            End Using
+        Catch ex As Exception
+        End Try
+    End Sub
+End Class
+
+''' <summary>
+''' A scripted mail server on 127.0.0.1: each connection gets the next list of message ids; a
+''' password other than "secret" is refused. POP3 (optionally over TLS) or IMAP.
+''' </summary>
+Public Class MailPeer : Inherits LoopbackPeer
+    Private ReadOnly idLists As Queue(Of String())
+    Private ReadOnly imap As Boolean
+    Private ReadOnly cert As X509Certificate2
+
+    Public Sub New(ByVal bImap As Boolean, ByVal certificate As X509Certificate2, ByVal ParamArray lists()() As String)
+        imap = bImap : cert = certificate
+        idLists = New Queue(Of String())(lists)
+        StartServing()
+    End Sub
+
+    Protected Overrides Sub Serve()
         Try
             Do While idLists.Count > 0
                 Dim ids As String() = idLists.Dequeue()
@@ -111,8 +165,4 @@ Public Class MailPeer : Implements IDisposable
         Next
         Return New X509Certificate2(Path.Combine(sDir, "c.pfx"), "x")
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        listener.Stop()
-    End Sub
 End Class

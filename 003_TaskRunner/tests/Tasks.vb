@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Threading
 
 ''' <summary>
@@ -59,57 +57,3 @@ Public Module Tasks
         db.RunSQL("DELETE FROM tblObjs WHERE ObjNm='Options'", True)
     End Sub
 End Module
-
-''' <summary>A scripted SMTP server on 127.0.0.1 that takes one message and keeps its text.</summary>
-Public Class SmtpPeer : Implements IDisposable
-    Private ReadOnly listener As New TcpListener(IPAddress.Loopback, 0)
-    Private ReadOnly worker As Thread
-    Public Message As String
-
-    Public Sub New()
-        listener.Start()
-        worker = New Thread(AddressOf Serve) With {.IsBackground = True}
-        worker.Start()
-    End Sub
-
-    Public ReadOnly Property Port As Integer
-        Get
-            Return CType(listener.LocalEndpoint, IPEndPoint).Port
-        End Get
-    End Property
-
-    Private Sub Serve()
-        Try
-            Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
-                client.ReceiveTimeout = 20000
-                Dim reader As New StreamReader(stream), writer As New StreamWriter(stream) With {.AutoFlush = True, .NewLine = vbCrLf}
-                writer.WriteLine("220 peer ready")
-                Do
-                    Dim sLine As String = reader.ReadLine()
-                    If sLine Is Nothing Then Exit Do
-                    If sLine.StartsWith("DATA") Then
-                        writer.WriteLine("354 go on")
-                        Dim body As New Text.StringBuilder
-                        Do
-                            sLine = reader.ReadLine()
-                            If sLine = "." Then Exit Do
-                            body.AppendLine(sLine)
-                        Loop
-                        Message = body.ToString()
-                        writer.WriteLine("250 queued")
-                    ElseIf sLine.StartsWith("QUIT") Then
-                        writer.WriteLine("221 bye")
-                        Exit Do
-                    Else
-                        writer.WriteLine("250 ok")
-                    End If
-                Loop
-            End Using
-        Catch ex As Exception
-        End Try
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        listener.Stop()
-    End Sub
-End Class

@@ -111,7 +111,8 @@ Partial Module modFunc
                 ElseIf ht("cboRead.Text") = "Open Website..." Then
                     logs.OpenBrowser(ht("txtRead.Text"))
                 Else
-                    Process.Start("mailto:")
+                    ' The opener of mailto: addresses is the default email client.
+                    logs.OpenBrowser("mailto:")
                 End If
             Catch ex As Exception
                 logs.LogHndlr("ErrTrace.log", ex.Message & vbCrLf & ex.StackTrace)

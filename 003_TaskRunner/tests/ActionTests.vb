@@ -61,4 +61,25 @@ Public Class ActionTests
         Assert.Equal("Error Occured!", TaskRow("PingNowhere")("Status"))
         Assert.Contains("The Task: ""PingNowhere"" (Action: ""Ping an IP"") failed. Details: Ping of nowhere.invalid failed.", LogText("TskSch.log"))
     End Sub
+    <Fact>
+    Public Sub OpenFileUsesTheProgramRegisteredForItsType()
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Dim sViewer As String = Path.Combine(sDir, "viewer.exe"), sDoc As String = Path.Combine(sDir, "notes.tst")
+        File.WriteAllText(sViewer, "#!/bin/sh" & vbLf & "sleep 1; echo ""$1"" > " & sDir & "/opened" & vbLf)
+        Process.Start("chmod", "+x " & sViewer).WaitForExit()
+        File.WriteAllText(sDoc, "x")
+        Using ext = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".tst"), cmd = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("tstfile\shell\open\command")
+            ext.SetValue("", "tstfile")
+            cmd.SetValue("", """" & sViewer & """ ""%1""")
+        End Using
+        Try
+            RunOnDemand(NewTask("OpenDoc", "Run Executable/Open File", "roMeth.Text", "Open File", "roFile.Text", sDoc))
+            Assert.Equal("", TaskRow("OpenDoc")("Status"))
+            Assert.Equal(sDoc, File.ReadAllText(Path.Combine(sDir, "opened")).Trim())
+        Finally
+            Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(".tst")
+            Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("tstfile")
+        End Try
+    End Sub
 End Class

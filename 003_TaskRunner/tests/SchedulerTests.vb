@@ -132,4 +132,63 @@ Public Class SchedulerTests
         Array.Sort(items, Function(a, b) kept.Compare(a, b))
         Assert.Equal("On Demand", items(items.Length - 1).SubItems(3).Text)
     End Sub
+    ''' <summary>Saves a task as the editor does and lists it in the Task Scheduler window.</summary>
+    Private Shared Sub SaveTask(ByVal ht As Hashtable, ByVal sSchTyp As String)
+        Dim db As New clsDB, ts As New clsTS
+        db.ReSer(ht, "Tsk(" & ht("txtName.Text") & ")", "Objs")
+        db.RunSQL("INSERT INTO tblTS VALUES('" & ht("txtName.Text") & "','" & ht("cboAct.Text") & "','" & sSchTyp & "','" & ts.GetRunTime(ht) & "','','')", True)
+    End Sub
+
+    Private Shared Function ListItem(ByVal sName As String) As ListViewItem
+        Return mySch.lvwSch.Items.Cast(Of ListViewItem).First(Function(i) i.Text = sName)
+    End Function
+
+    Private Shared Sub SelectOnly(ByVal sName As String)
+        For Each i As ListViewItem In mySch.lvwSch.Items
+            i.Selected = (i.Text = sName)
+        Next
+        mySch.lvwSch.FocusedItem = ListItem(sName)
+    End Sub
+
+    <Fact>
+    Public Sub SchedulerWindowDeactivatesRunsAbortsAndDeletes()
+        Dim db As New clsDB
+        db.RunSQL("DELETE FROM tblTS", True)
+        Dim at As Date = Now.Date.AddHours(12).AddMinutes(30)
+        SaveTask(Sched("Daily", "txtName.Text", "Nightly", "cboDType.Text", "Day(s)", "txtDaily.Text", "1", "dtpTime.Value", at), "Run Daily")
+        SaveTask(NewTask("Sleepy", "Run Executable/Open File", "roMeth.Text", "Run Executable", "roFile.Text", "/bin/sleep", "roArg.Text", "30"), "Run On Demand")
+        Dim sNext As String = TaskRow("Nightly")("NextRun")
+        mySch = New frmSch
+        mySch.Show()
+        Using boxes As New BoxAnswerer(DialogResult.Yes)
+            SelectOnly("Nightly")
+            mySch.mnuAct.PerformClick()
+            Assert.Equal("Deactivated", TaskRow("Nightly")("NextRun"))
+            Assert.Equal("Deactivated", ListItem("Nightly").SubItems(3).Text)
+            mySch.mnuAct.PerformClick()
+            Assert.Equal(sNext, TaskRow("Nightly")("NextRun"))
+
+            SelectOnly("Sleepy")
+            mySch.mnuRun.PerformClick()
+            WaitFor(Function()
+                        Windows.Forms.Application.DoEvents()
+                        Return dtTasks.Select("Status='Running'").Length = 1
+                    End Function)
+            mySch.ItemRefresh("Sleepy")
+            SelectOnly("Sleepy")
+            mySch.mnuAbort.PerformClick()
+            WaitFor(Function() dtTasks.Rows.Count = 0 AndAlso thrTH Is Nothing)
+            Assert.Equal("Canceled.", TaskRow("Sleepy")("Status"))
+            Assert.Contains("The Task: ""Sleepy"" (Action: ""Run Executable/Open File"") was canceled.", LogText("TskSch.log"))
+
+            SelectOnly("Nightly")
+            mySch.mnuDelete.PerformClick()
+            Assert.Null(db.RunSQL("SELECT ItmNm FROM tblTS WHERE ItmNm='Nightly'", True))
+            Assert.Null(db.DeSer("Tsk(Nightly)", "Objs"))
+            Assert.DoesNotContain("Nightly", mySch.lvwSch.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Equal(5, boxes.Seen.Count)
+        End Using
+        mySch.Close()
+        db.RunSQL("DELETE FROM tblTS", True)
+    End Sub
 End Class

@@ -57,3 +57,26 @@ Public Module Tasks
         db.RunSQL("DELETE FROM tblObjs WHERE ObjNm='Options'", True)
     End Sub
 End Module
+
+''' <summary>Answers the program's message boxes (forms under Mono) with one result, keeping their captions.</summary>
+Public Class BoxAnswerer : Implements IDisposable
+    Private ReadOnly timer As New System.Windows.Forms.Timer With {.Interval = 100}
+    Public ReadOnly Seen As New List(Of String)
+
+    Public Sub New(ByVal answer As System.Windows.Forms.DialogResult)
+        AddHandler timer.Tick, Sub()
+                                   For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
+                                       If f.GetType().Name = "MessageBoxForm" Then
+                                           Seen.Add(f.Text)
+                                           f.DialogResult = answer
+                                           f.Close()
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+    End Sub
+End Class

@@ -28,10 +28,12 @@ Public Module Tasks
         WaitFor(Function() dtTasks.Rows.Count = 0 AndAlso thrTH Is Nothing)
     End Sub
 
+    ''' <summary>Waits at most 60 s, pumping this thread's window messages (pop-ups are invoked onto it).</summary>
     Public Sub WaitFor(ByVal cond As Func(Of Boolean))
         Dim until As Date = Now.AddSeconds(60)
         Do Until cond()
             If Now > until Then Throw New TimeoutException()
+            System.Windows.Forms.Application.DoEvents()
             Thread.Sleep(50)
         Loop
     End Sub

@@ -191,4 +191,37 @@ Public Class SchedulerTests
         mySch.Close()
         db.RunSQL("DELETE FROM tblTS", True)
     End Sub
+    ''' <summary>Opens the task editor for a new pop-up reminder with a name and a schedule kind.</summary>
+    Private Shared Function Editor(ByVal sName As String, ByVal sSch As String) As frmTask
+        myTask = New frmTask
+        myTask.Show()
+        myTask.txtName.Text = sName
+        myTask.cboAct.Text = "Reminder Notification"
+        myTask.cboSch.Text = sSch
+        myTask.chkCplt.Checked = True : myTask.chkCPop.Checked = True : myTask.rnPop.Text = "Stand up"
+        Return myTask
+    End Function
+
+    <Fact>
+    Public Sub EditorSavesTheScheduleOrRefusesWithItsMessage()
+        Dim db As New clsDB, ts As New clsTS
+        db.RunSQL("DELETE FROM tblTS", True)
+        Dim frm As frmTask = Editor("Morning", "Weekly")
+        frm.chkW1.Checked = True : frm.chkW4.Checked = True
+        frm.btnOK.PerformClick()
+        Dim row As DataRow = TaskRow("Morning")
+        Assert.Equal("Reminder Notification", row("ItmAct"))
+        Assert.StartsWith("Run every 1 Week(s) on: ", CStr(row("SchTyp")))
+        Assert.Equal(ts.GetRunTime(db.DeSer("Tsk(Morning)", "Objs")), row("NextRun"))
+
+        Using boxes As New BoxAnswerer(Windows.Forms.DialogResult.No)
+            Editor("", "On Demand").btnOK.PerformClick()
+            Editor("Morning", "On Demand").btnOK.PerformClick()
+            Editor("Weekday", "Weekly").btnOK.PerformClick()
+            Assert.Equal(3, boxes.Seen.Count)
+        End Using
+        Assert.Equal(1L, db.RunSQL("SELECT COUNT(*) FROM tblTS", True))
+        Assert.StartsWith("Run every 1 Week(s)", CStr(TaskRow("Morning")("SchTyp")))
+        db.RunSQL("DELETE FROM tblTS", True)
+    End Sub
 End Class

@@ -4,6 +4,7 @@ using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Threading;
+using System.Data;
 using System.Windows.Forms;
 using Extra;
 using VistaDB.DDA;
@@ -84,6 +85,36 @@ namespace DataMigrationWizard.Tests
 			Assert.Equal(new[] { "ID", "FullName" }, Enumerable.Range(0, t.ColumnCount).Select(i => t[i].Name));
 			using (IVistaDBTable rows = db.OpenTable("Customers", false, true))
 				Assert.Equal("Ann Lee", rows.Get(1).Value);
+			db.Close();
+		}
+
+		[Fact]
+		public void ViewIsEditedInItsPanelAndSelectionButtonsApplyToAll()
+		{
+			Sources.MakeVistaDB(F("old.vdb"), "pw");
+			MainForm form = Drive("pw");
+			Pump(() => form.btnNext.Enabled);
+			var lvTables = Field<ListView>(form.CurrentPage, "lvTables");
+			Field<Button>(form.CurrentPage, "btnUnselectAll").PerformClick();
+			Assert.False(form.Engine.DestinationDbStructure[0].Checked || form.Engine.DestinationDbStructure.Views[0].Checked);
+			Field<Button>(form.CurrentPage, "btnSelectAll").PerformClick();
+			Assert.True(form.Engine.DestinationDbStructure[1].Checked && form.Engine.DestinationDbStructure.Views[0].Checked);
+
+			lvTables.FocusedItem = lvTables.Items[2];
+			lvTables.Items[2].Selected = true;
+			var view = Field<ViewProperties>(form.CurrentPage, "viewWnd");
+			Assert.True(view.Visible);
+			Assert.Equal("BigOrders", view.txtNewName.Text);
+			view.txtNewName.Text = "LargeOrders";
+			view.txtNewDesc.Text = "over ten";
+
+			form.btnNext.PerformClick();
+			Pump(() => form.btnFinish.Enabled);
+			form.btnFinish.PerformClick();
+			IVistaDBDatabase db = VistaDBEngine.OpenDatabase(F("new.vdb3"), null, 0);
+			var views = new DataTable();
+			new VistaDB.Provider.VistaDBDataAdapter("SELECT * FROM GetViews()", new VistaDB.Provider.VistaDBConnection(db)).Fill(views);
+			Assert.Equal("LargeOrders", views.Rows[0][0]);
 			db.Close();
 		}
 

@@ -1,4 +1,5 @@
 Imports System.Net
+Imports System.Windows.Forms
 Imports System.Security.Cryptography.X509Certificates
 
 ''' <summary>The Email Monitor: accounts added through the account form, checks against scripted servers.</summary>
@@ -76,5 +77,80 @@ Public Class EmailMonitorTests
             Assert.Contains("Account ""Bad"": Login failed", LogText("EmlErr.log"))
             Assert.Equal("Good - 1 new message(s)", Line("Good")("Display"))
         End Using
+    End Sub
+    <Fact>
+    Public Sub AccountsAreAddedEditedAndDeletedInTheMonitorWindow()
+        Dim db As New clsDB
+        db.RunSQL("DELETE FROM tblVars WHERE VarNm='EmlInfo'", True)
+        Dim sServer As String = "mail.example.test", iNotices As Integer
+        myEml = New frmEml
+        myEml.Show()
+        Using boxes As New BoxAnswerer(Windows.Forms.DialogResult.Yes,
+                                       Sub(f)
+                                           If TypeOf f Is frmInfo Then
+                                               iNotices += 1
+                                               CType(f, frmInfo).chkOpt.Checked = True
+                                               CType(f, frmInfo).btnOK.PerformClick()
+                                           ElseIf TypeOf f Is frmAcct Then
+                                               Dim acct As frmAcct = f
+                                               If acct.CurAcct Is Nothing Then
+                                                   acct.txtName.Text = "Work" : acct.cboType.Text = "POP" : acct.txtUser.Text = "me"
+                                                   acct.txtPass.Text = "secret" : acct.chkWav.Checked = False
+                                               End If
+                                               acct.txtSvr.Text = sServer : acct.txtPort.Text = "110"
+                                               acct.btnOK.PerformClick()
+                                           End If
+                                       End Sub)
+            myEml.mnuNew.PerformClick()
+            Assert.Equal(1, iNotices)
+            Assert.Equal("Ignore", db.RunSQL("SELECT VarVal FROM tblVars WHERE VarNm='EmlInfo'", True))
+            Assert.Equal("Work - Waiting for next Email Check", myEml.lvwEml.Items(0).Text)
+            Dim ht As Hashtable = db.DeSer("Eml(Work)", "Objs")
+            Assert.Equal("mail.example.test", ht("txtSvr.Text"))
+            Assert.NotEqual("secret", ht("txtPass.Text"))
+
+            sServer = "pop.example.test"
+            myEml.lvwEml.Items(0).Selected = True
+            myEml.lvwEml.FocusedItem = myEml.lvwEml.Items(0)
+            myEml.mnuProp.PerformClick()
+            Assert.Equal("pop.example.test", db.DeSer("Eml(Work)", "Objs")("txtSvr.Text"))
+            Assert.Equal(1, iNotices)
+
+            myEml.lvwEml.Items(0).Selected = True
+            myEml.mnuDelete.PerformClick()
+            Assert.Equal(0, myEml.lvwEml.Items.Count)
+            Assert.Null(db.DeSer("Eml(Work)", "Objs"))
+        End Using
+        myEml.Close()
+    End Sub
+    <Fact>
+    Public Sub ReadMailRunsTheAccountsMethodFromTheListAndFromThePopUp()
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Dim sApp As String = Path.Combine(sDir, "reader.sh"), sRan As String = Path.Combine(sDir, "ran")
+        File.WriteAllText(sApp, "#!/bin/sh" & vbLf & "echo read >> " & sRan & vbLf)
+        Process.Start("chmod", "+x " & sApp).WaitForExit()
+        AddAccount("Reader", "POP", 110)
+        Dim db As New clsDB
+        Dim ht As Hashtable = db.DeSer("Eml(Reader)", "Objs")
+        ht("cboRead.Text") = "Open Application..." : ht("txtRead.Text") = sApp
+        db.ReSer(ht, "Eml(Reader)", "Objs")
+
+        myEml = New frmEml
+        myEml.Show()
+        myEml.lvwEml.Items(0).Selected = True
+        myEml.lvwEml.FocusedItem = myEml.lvwEml.Items(0)
+        myEml.mnuRead.PerformClick()
+        WaitFor(Function() File.Exists(sRan))
+        myEml.Close()
+
+        myMain = New frmMain
+        Dim h As IntPtr = myMain.Handle
+        myMain.ShowNtfy("Reader: 1 new message(s)." & vbLf & "Click here to read.", "Reader")
+        Dim link As LinkLabel = Application.OpenForms.Cast(Of Form).SelectMany(Function(f) f.Controls.OfType(Of LinkLabel)).First(Function(l) l.Text.Contains("Reader: 1 new"))
+        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+        WaitFor(Function() File.ReadAllLines(sRan).Length = 2)
+        myMain = Nothing
+        Directory.Delete(sDir, True)
     End Sub
 End Class

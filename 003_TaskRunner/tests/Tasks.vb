@@ -60,18 +60,24 @@ Public Module Tasks
     End Sub
 End Module
 
-''' <summary>Answers the program's message boxes (forms under Mono) with one result, keeping their captions.</summary>
+''' <summary>
+''' Answers the program's message boxes (forms under Mono) with one result, keeping their captions;
+''' any other dialog the program opens is handed once to the given handler.
+''' </summary>
 Public Class BoxAnswerer : Implements IDisposable
     Private ReadOnly timer As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly handled As New HashSet(Of System.Windows.Forms.Form)
     Public ReadOnly Seen As New List(Of String)
 
-    Public Sub New(ByVal answer As System.Windows.Forms.DialogResult)
+    Public Sub New(ByVal answer As System.Windows.Forms.DialogResult, Optional ByVal dialog As Action(Of System.Windows.Forms.Form) = Nothing)
         AddHandler timer.Tick, Sub()
                                    For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
                                        If f.GetType().Name = "MessageBoxForm" Then
                                            Seen.Add(f.Text)
                                            f.DialogResult = answer
                                            f.Close()
+                                       ElseIf dialog IsNot Nothing AndAlso f.Modal AndAlso handled.Add(f) Then
+                                           dialog(f)
                                        End If
                                    Next
                                End Sub

@@ -109,4 +109,29 @@ Public Class BackupTests : Implements IDisposable
         RunOnDemand(Backup("NoLogin", "FTP Backup", "bdAddr.Text", "ftp://127.0.0.1"))
         Assert.Contains("""NoLogin"" (Action: ""Backup/Download/Delete"") encountered errors. Details: FTP Login Failed. Incomplete credentials.", LogText("TskSch.log"))
     End Sub
+    <Fact>
+    Public Sub WebDownloadAndLocalDelete()
+        Dim http As New Net.HttpListener
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim iPort As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        http.Prefixes.Add("http://127.0.0.1:" & iPort & "/")
+        http.Start()
+        Dim server As New Threading.Thread(Sub()
+                                               Dim ctx As Net.HttpListenerContext = http.GetContext()
+                                               Dim body As Byte() = Text.Encoding.UTF8.GetBytes("served")
+                                               ctx.Response.OutputStream.Write(body, 0, body.Length)
+                                               ctx.Response.Close()
+                                           End Sub) With {.IsBackground = True}
+        server.Start()
+        RunOnDemand(NewTask("Web", "Backup/Download/Delete", "bdType.Text", "Web Download", "bdDest.Text", sDest,
+                            "bdSrc.Items", New ArrayList From {New ListViewItem({"http://127.0.0.1:" & iPort & "/page.txt", "File"})}))
+        http.Stop()
+        Assert.Equal("served", File.ReadAllText(Path.Combine(sDest, "Web(Download)", "page.txt")))
+
+        RunOnDemand(Backup("Purge", "Local Delete"))
+        Assert.Empty(Directory.GetFiles(sSrc))
+        Assert.Equal("", TaskRow("Purge")("Status"))
+    End Sub
 End Class

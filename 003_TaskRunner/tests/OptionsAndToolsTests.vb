@@ -94,4 +94,30 @@ Public Class OptionsAndToolsTests
         mySD.Close()
         db.RunSQL("DELETE FROM tblTS", True)
     End Sub
+    <Fact>
+    Public Sub LogWindowShowsTheLogClosesWithEscapeAndKeepsItsPlace()
+        Dim logs As New clsMisc
+        logs.LogHndlr("TskSch.log", "shown in the window")
+        For Each iLeft As Integer In {0, 1}
+            MenuTSLog()
+            Dim frm As frmLog = Application.OpenForms.OfType(Of frmLog).Single()
+            Assert.Equal(LogText("TskSch.log"), frm.txtLog.Text)
+            If iLeft = 1 Then
+                Assert.Equal(123, frm.Left)
+            Else
+                frm.Left = 123
+            End If
+            GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.txtLog, {New KeyPressEventArgs(ChrW(Keys.Escape))})
+            Assert.True(frm.IsDisposed)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseBackupIsWritten()
+        myMain = New frmMain
+        File.Delete(sDPath & "/TRBak.db")
+        GetType(frmMain).GetMethod("timBak_Tick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(myMain, {Nothing, EventArgs.Empty})
+        Assert.True(New FileInfo(sDPath & "/TRBak.db").Length > 0)
+        myMain = Nothing
+    End Sub
 End Class

@@ -57,5 +57,6 @@ Public Class StartTests
         Assert.True(bRB)
         db.RunSQL("DELETE FROM tblObjs WHERE ObjNm='Options'", True)
         modMain.AppLoad()
+        bRB = False
     End Sub
 End Class

@@ -132,7 +132,13 @@ Public Class frmBrws
         If alIcon.Contains(LCase(sExt)) Then
             arr.Add(New ListViewItem(New String() {fl.Name, "1"}, alIcon.IndexOf(sExt)))
         Else
-            ic = GetIcon.GetExtIcon(sExt, True)
+            Try
+                ic = GetIcon.GetExtIcon(sExt, True)
+            Catch ex As Exception
+                ' Without the shell's icon (a Windows call) the file is listed with no image.
+                arr.Add(New ListViewItem(New String() {fl.Name, "1"}, -1))
+                Return
+            End Try
             imgSml.Images.Add(ic)
             alIcon.Add(LCase(sExt))
             arr.Add(New ListViewItem(New String() {fl.Name, "1"}, imgSml.Images.Count - 1))

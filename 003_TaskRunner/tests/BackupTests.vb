@@ -134,4 +134,18 @@ Public Class BackupTests : Implements IDisposable
         Assert.Empty(Directory.GetFiles(sSrc))
         Assert.Equal("", TaskRow("Purge")("Status"))
     End Sub
+    <Fact>
+    Public Sub BrowserListsTheFtpServersFoldersAndFiles()
+        Dim sRoot As String = StartFtp()
+        Directory.CreateDirectory(Path.Combine(sRoot, "pub"))
+        File.WriteAllText(Path.Combine(sRoot, "top.txt"), "t")
+        myTask = New frmTask
+        myTask.bdAddr.Text = "ftp://127.0.0.1" : myTask.bdUser.Text = "u" : myTask.bdPass.Text = "p" : myTask.bdPasv.Checked = True
+        Dim brws As New frmBrws With {.BrowseType = "FTP File"}
+        brws.Show()
+        Assert.Equal({"pub", "top.txt"}, brws.lvwBrws.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray())
+        brws.Close()
+        myTask.Dispose()
+        myTask = Nothing
+    End Sub
 End Class

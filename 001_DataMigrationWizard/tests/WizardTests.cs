@@ -119,6 +119,46 @@ namespace DataMigrationWizard.Tests
 		}
 
 		[Fact]
+		public void SourceAndDestinationPagesAskForWhatEachKindNeeds()
+		{
+			File.WriteAllText(F("books.sdf"), "");
+			var form = new MainForm();
+			form.Show();
+			((PageStep1)form.CurrentPage).kinds[3].Checked = true;
+			form.btnNext.PerformClick();
+			var p2 = (PageStep2)form.CurrentPage;
+			Assert.True(p2.txtFile.Visible);
+			Assert.False(p2.nudCypher.Visible);
+			Assert.False(form.btnNext.Enabled);
+			p2.txtFile.Text = F("books.sdf");
+			Assert.True(form.btnNext.Enabled);
+			Assert.Equal(MigrationType.SqlServerCe, form.MT);
+
+			form.btnBack.PerformClick();
+			((PageStep1)form.CurrentPage).kinds[1].Checked = true;
+			form.btnNext.PerformClick();
+			Assert.False(p2.txtFile.Visible);
+			Assert.False(form.btnNext.Enabled);
+			p2.txtConnection.Text = "Server=db;Database=shop";
+			p2.chkOleHeaders.Checked = true;
+			Assert.True(form.btnNext.Enabled);
+			Assert.Equal(new object[] { MigrationType.SQL, "Server=db;Database=shop", true }, new object[] { form.MT, form.ConnectionString, form.RemoveOLEHeaders });
+
+			form.btnNext.PerformClick();
+			var p3 = (PageStep3)form.CurrentPage;
+			Assert.False(form.btnNext.Enabled);
+			p3.txtFile.Text = F("shop.vdb3");
+			p3.chkUnicode.Checked = true;
+			p3.chkAppend.Checked = true;
+			p3.nudCodePage.Value = 1250;
+			p3.txtScript.Text = F("shop.vdm");
+			Assert.True(form.btnNext.Enabled);
+			Assert.Equal(new object[] { F("shop.vdb3"), true, true, 1250, F("shop.vdm") },
+				new object[] { form.DestinationDatabase, form.UseUnicode, form.uppendData, form.CodePage, form.VDMFileName });
+			form.Close();
+		}
+
+		[Fact]
 		public void WrongPasswordAsksToGoBack()
 		{
 			Sources.MakeVistaDB(F("old.vdb"), "pw");

@@ -224,4 +224,31 @@ Public Class SchedulerTests
         Assert.StartsWith("Run every 1 Week(s)", CStr(TaskRow("Morning")("SchTyp")))
         db.RunSQL("DELETE FROM tblTS", True)
     End Sub
+    <Fact>
+    Public Sub PropertiesEditAndCloneGoThroughTheEditor()
+        Dim db As New clsDB
+        db.RunSQL("DELETE FROM tblTS", True)
+        Dim frm As frmTask = Editor("Morning", "Weekly")
+        frm.chkW2.Checked = True
+        frm.btnOK.PerformClick()
+        mySch = New frmSch
+        mySch.Show()
+        Using boxes As New BoxAnswerer(Windows.Forms.DialogResult.Yes,
+                                       Sub(f)
+                                           Dim editor As frmTask = f
+                                           If editor.txtName.Text = "" Then editor.txtName.Text = "Evening" Else editor.rnPop.Text = "Drink water"
+                                           editor.btnOK.PerformClick()
+                                       End Sub)
+            SelectOnly("Morning")
+            mySch.mnuProp.PerformClick()
+            Assert.Equal("Drink water", db.DeSer("Tsk(Morning)", "Objs")("rnPop.Text"))
+            SelectOnly("Morning")
+            mySch.ctmClone.PerformClick()
+        End Using
+        Assert.Equal(TaskRow("Morning")("SchTyp"), TaskRow("Evening")("SchTyp"))
+        Assert.Equal("Drink water", db.DeSer("Tsk(Evening)", "Objs")("rnPop.Text"))
+        Assert.Equal({"Evening", "Morning"}, mySch.lvwSch.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(t) t))
+        mySch.Close()
+        db.RunSQL("DELETE FROM tblTS", True)
+    End Sub
 End Class

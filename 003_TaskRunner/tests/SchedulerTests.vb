@@ -228,7 +228,7 @@ Public Class SchedulerTests
     Public Sub PropertiesEditAndCloneGoThroughTheEditor()
         Dim db As New clsDB
         db.RunSQL("DELETE FROM tblTS", True)
-        Dim frm As frmTask = Editor("Morning", "Weekly")
+        Dim frm As frmTask = Editor("Lunch", "Weekly")
         frm.chkW2.Checked = True
         frm.btnOK.PerformClick()
         mySch = New frmSch
@@ -236,18 +236,18 @@ Public Class SchedulerTests
         Using boxes As New BoxAnswerer(Windows.Forms.DialogResult.Yes,
                                        Sub(f)
                                            Dim editor As frmTask = f
-                                           If editor.txtName.Text = "" Then editor.txtName.Text = "Evening" Else editor.rnPop.Text = "Drink water"
+                                           If editor.txtName.Text = "" Then editor.txtName.Text = "Supper" Else editor.rnPop.Text = "Drink water"
                                            editor.btnOK.PerformClick()
                                        End Sub)
-            SelectOnly("Morning")
+            SelectOnly("Lunch")
             mySch.mnuProp.PerformClick()
-            Assert.Equal("Drink water", db.DeSer("Tsk(Morning)", "Objs")("rnPop.Text"))
-            SelectOnly("Morning")
+            Assert.Equal("Drink water", db.DeSer("Tsk(Lunch)", "Objs")("rnPop.Text"))
+            SelectOnly("Lunch")
             mySch.ctmClone.PerformClick()
         End Using
-        Assert.Equal(TaskRow("Morning")("SchTyp"), TaskRow("Evening")("SchTyp"))
-        Assert.Equal("Drink water", db.DeSer("Tsk(Evening)", "Objs")("rnPop.Text"))
-        Assert.Equal({"Evening", "Morning"}, mySch.lvwSch.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(t) t))
+        Assert.Equal(TaskRow("Lunch")("SchTyp"), TaskRow("Supper")("SchTyp"))
+        Assert.Equal("Drink water", db.DeSer("Tsk(Supper)", "Objs")("rnPop.Text"))
+        Assert.Equal({"Lunch", "Supper"}, mySch.lvwSch.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(t) t))
         mySch.Close()
         db.RunSQL("DELETE FROM tblTS", True)
     End Sub

@@ -102,6 +102,13 @@ Public Class BackupTests : Implements IDisposable
                             "bdSrc.Items", New ArrayList From {New ListViewItem({"pub", "Folder"})}}).ToArray()))
         Assert.Equal("fresh", File.ReadAllText(Path.Combine(sDest, "Fetch(Download)", "pub", "news.txt")))
 
+        File.WriteAllText(Path.Combine(sRoot, "pub", "old.log"), "stale")
+        RunOnDemand(NewTask("Prune", "Backup/Download/Delete", login.Concat({"bdPass.Text", cryp.Encrypt("p"), "bdType.Text", "FTP Delete", "bdFltr.Checked", True,
+                            "bdFltrs.Items", New ArrayList From {"Include:  file extension equals "".log"""},
+                            "bdSrc.Items", New ArrayList From {New ListViewItem({"pub", "Folder"})}}).ToArray()))
+        Assert.Equal("", TaskRow("Prune")("Status"))
+        Assert.Equal({"news.txt"}, Directory.GetFiles(Path.Combine(sRoot, "pub")).Select(Function(f) Path.GetFileName(f)))
+
         RunOnDemand(Backup("Denied", "FTP Backup", login.Concat({"bdPass.Text", cryp.Encrypt("wrong")}).ToArray()))
         Assert.Equal("Error Occured!", TaskRow("Denied")("Status"))
         Assert.Contains("The Task: ""Denied"" (Action: ""Backup/Download/Delete"") encountered errors. Details: Code: 530 Message: Authentication failed.", LogText("TskSch.log"))

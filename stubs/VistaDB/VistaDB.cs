@@ -408,7 +408,7 @@ namespace VistaDB.DDA
 		private int pos;
 		private object[] newRow;
 
-		public Table(Database db, TableSchema schema, bool readOnly)
+		public Table(Database db, TableSchema schema)
 		{
 			this.db = db;
 			this.schema = schema;
@@ -600,7 +600,7 @@ namespace VistaDB.DDA
 
 		public IVistaDBTable OpenTable(string tableName, bool exclusive, bool readOnly)
 		{
-			return new Table(this, (TableSchema)TableSchema(tableName), readOnly);
+			return new Table(this, (TableSchema)TableSchema(tableName));
 		}
 
 		public IVistaDBTableSchema NewTable(string tableName)

@@ -82,6 +82,7 @@ Partial Public Class clsTS
                             If iVal = 9 Then
                                 Threading.Thread.Sleep(1000)
                                 iVal = -1
+                                Exit For
                             End If
                         Next
                     End If

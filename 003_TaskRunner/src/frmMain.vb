@@ -319,7 +319,11 @@ LAbort:
             dTab = CType(objDB.RunSQL("SELECT * FROM tblTS WHERE NextRun Like 'SS idle for%'", False), DataTable)
 
             If Not dTab Is Nothing Then
-                SystemParametersInfo(SPI_SCREENSAVERRUNNING, 0, bSS, 0)
+                ' Where user32 is not to be had, the screensaver counts as not running.
+                Try
+                    SystemParametersInfo(SPI_SCREENSAVERRUNNING, 0, bSS, 0)
+                Catch
+                End Try
 
                 If bSS Then
                     If dSS = Date.MinValue Then dSS = Now
@@ -609,6 +613,12 @@ LAbort:
     ''' passed to Win32Shutdown as its flags. A failure is logged and the process also ends.
     ''' </summary>
     Public Sub TRExit(ByVal iType As Integer)    '-1 = exit TR; 0... = shutdown comp.
+
+        ' frmSD and the task actions call this from their threads; the work runs on the UI thread.
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of Integer)(AddressOf TRExit), iType)
+            Exit Sub
+        End If
 
         Dim objDB As New clsDB
         Dim objMsc As New clsMisc

@@ -75,10 +75,10 @@ Public Class frmSD
             If dtTasks.Rows.Count > 0 Then
                 Dim strRow As String
                 Me.WindowState = FormWindowState.Normal
-                ' Polls once a second until no task has Status 'Running'. This blocks only the
-                ' background thread.
+                ' Polls once a second until no task is Queued, Active or Running. This blocks only
+                ' the background thread.
                 While 1 = 1
-                    strRow = CStr(myTS.GetTasks(modFunc.clsTS.GetTaskTypes.GetFirstName, "Status='Running'"))
+                    strRow = CStr(myTS.GetTasks(modFunc.clsTS.GetTaskTypes.GetFirstName, "Status IN ('Queued','Active','Running')"))
                     If strRow Is Nothing Then Exit While
                     lblTsk.Text = strRow
                     Threading.Thread.Sleep(1000)

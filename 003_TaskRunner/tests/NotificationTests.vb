@@ -23,6 +23,8 @@ Public Class NotificationTests
         db.ReSer(ht, "Tsk(Hourly)", "Objs")
         db.RunSQL("DELETE FROM tblTS", True)
         db.RunSQL("INSERT INTO tblTS VALUES('Hourly','Run Executable/Open File','Run Daily','" & Format(Now, sTFmt & " " & sDFmt) & "','','')", True)
+        ' A ScreenSaver task beside it: the screensaver query (user32) is not to be had here.
+        db.RunSQL("INSERT INTO tblTS VALUES('Idle','Reminder Notification','Run when idle','SS idle for 5 min.','','')", True)
         Tick("timSch")
         WaitFor(Function() dtTasks.Rows.Count = 0 AndAlso thrTH Is Nothing)
         Assert.True(File.Exists(sOut))

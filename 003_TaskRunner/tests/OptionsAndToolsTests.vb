@@ -67,12 +67,12 @@ Public Class OptionsAndToolsTests
     End Sub
 
     <Fact>
-    Public Sub ShutdownManagerRunsShutdownTasks()
+    Public Sub ShutdownManagerRunsShutdownTasksBeforeItsCountdown()
         Dim db As New clsDB
         db.RunSQL("DELETE FROM tblTS", True)
         Dim sOut As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Dim ht As Hashtable = NewTask("AtExit", "Run Executable/Open File", "chkSD.Checked", True, "roMeth.Text", "Run Executable",
-                                      "roFile.Text", "/usr/bin/touch", "roArg.Text", sOut)
+                                      "roFile.Text", "/bin/sh", "roArg.Text", "-c ""sleep 1; touch " & sOut & """")
         db.ReSer(ht, "Tsk(AtExit)", "Objs")
         db.RunSQL("INSERT INTO tblTS VALUES('AtExit','Run Executable/Open File','Shutdown, Run On Demand','On Demand','','')", True)
 
@@ -81,15 +81,12 @@ Public Class OptionsAndToolsTests
         mySD.Show()
         Dim lblSts As Label = mySD.lblSts
         WaitFor(Function() lblSts.Text.StartsWith("TaskRunner will exit in"))
-        ' The countdown lasts 5 s and then ends the program: cancel it within 3 s, as Cancel Shutdown does.
-        Dim until As Date = Now.AddSeconds(3)
-        Do Until File.Exists(sOut) OrElse Now > until
-            Threading.Thread.Sleep(50)
-        Loop
+        ' The countdown lasts 5 s and then ends the program: cancel it at once, as Cancel Shutdown does.
         Dim thrSD = CType(GetType(frmSD).GetField("thrSD", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(mySD), BGWThread)
         thrSD.CancelAsync()
-        WaitFor(Function() dtTasks.Rows.Count = 0 AndAlso thrTH Is Nothing)
+        ' The queued task had finished before the countdown began.
         Assert.True(File.Exists(sOut))
+        WaitFor(Function() dtTasks.Rows.Count = 0 AndAlso thrTH Is Nothing)
         Assert.Contains("The Task: ""AtExit"" was started by TaskRunner.", LogText("TskSch.log"))
         mySD.Close()
         db.RunSQL("DELETE FROM tblTS", True)

@@ -84,6 +84,17 @@ Public Class SchedulerTests
     End Sub
 
     <Fact>
+    Public Sub TasksQueuedBehindAWaitingTaskRunWhenItEnds()
+        Dim sOut As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        RunOnDemand(NewTask("Await", "Run Executable/Open File", "chkWait.Checked", True, "roMeth.Text", "Run Executable", "roFile.Text", "/bin/sleep", "roArg.Text", "2"),
+                    NewTask("Behind1", "Run Executable/Open File", "roMeth.Text", "Run Executable", "roFile.Text", "/usr/bin/touch", "roArg.Text", sOut & "1"),
+                    NewTask("Behind2", "Run Executable/Open File", "roMeth.Text", "Run Executable", "roFile.Text", "/usr/bin/touch", "roArg.Text", sOut & "2"))
+        Assert.True(File.Exists(sOut & "1"))
+        Assert.True(File.Exists(sOut & "2"))
+        Assert.Equal("", TaskRow("Behind2")("Status"))
+    End Sub
+
+    <Fact>
     Public Sub StartupCheckRunsMissedTasksOrRetiresThem()
         Dim db As New clsDB, ts As New clsTS
         Dim sOut As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))

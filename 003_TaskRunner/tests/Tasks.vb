@@ -14,15 +14,17 @@ Public Module Tasks
         Return ht
     End Function
 
-    ''' <summary>Saves the task, queues it "manually." and waits (at most 60 s) until it is handled.</summary>
-    Public Sub RunOnDemand(ByVal ht As Hashtable)
+    ''' <summary>Saves the tasks, queues them "manually." and waits (at most 60 s) until they are handled.</summary>
+    Public Sub RunOnDemand(ByVal ParamArray hts() As Hashtable)
         Dim db As New clsDB, ts As New clsTS
-        Dim sName As String = ht("txtName.Text")
-        db.ReSer(ht, "Tsk(" & sName & ")", "Objs")
-        db.RunSQL("DELETE FROM tblTS WHERE ItmNm='" & sName & "'", True)
-        db.RunSQL("INSERT INTO tblTS (ItmNm,ItmAct,SchTyp,NextRun,LastRun,Status) VALUES('" & sName & "','" & ht("cboAct.Text") & "','Run On Demand','On Demand','','')", True)
-        db.RunSQL("UPDATE tblTS SET NextRun='" & ts.GetRunTime(ht, #5/10/1976#) & "', Status='Queued.' WHERE LOWER(ItmNm)='" & LCase(sName) & "'", True)
-        ts.AddTask(sName, ht("cboAct.Text"), "manually.", ht("chkWait.Checked"))
+        For Each ht As Hashtable In hts
+            Dim sName As String = ht("txtName.Text")
+            db.ReSer(ht, "Tsk(" & sName & ")", "Objs")
+            db.RunSQL("DELETE FROM tblTS WHERE ItmNm='" & sName & "'", True)
+            db.RunSQL("INSERT INTO tblTS (ItmNm,ItmAct,SchTyp,NextRun,LastRun,Status) VALUES('" & sName & "','" & ht("cboAct.Text") & "','Run On Demand','On Demand','','')", True)
+            db.RunSQL("UPDATE tblTS SET NextRun='" & ts.GetRunTime(ht, #5/10/1976#) & "', Status='Queued.' WHERE LOWER(ItmNm)='" & LCase(sName) & "'", True)
+            ts.AddTask(sName, ht("cboAct.Text"), "manually.", ht("chkWait.Checked"))
+        Next
         If thrSch Is Nothing Then thrSch = New BGWThread(AddressOf ts.TaskSch) : thrSch.Start()
         If thrTH Is Nothing Then thrTH = New BGWThread(AddressOf ts.TaskHndlr) : thrTH.Start()
         WaitFor(Function() dtTasks.Rows.Count = 0 AndAlso thrTH Is Nothing)
@@ -73,7 +75,7 @@ Public Class BoxAnswerer : Implements IDisposable
         AddHandler timer.Tick, Sub()
                                    For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
                                        If f.GetType().Name = "MessageBoxForm" Then
-                                           Seen.Add(f.Text)
+                                           If handled.Add(f) Then Seen.Add(f.Text)
                                            f.DialogResult = answer
                                            f.Close()
                                        ElseIf dialog IsNot Nothing AndAlso f.Modal AndAlso handled.Add(f) Then

@@ -41,7 +41,7 @@ namespace DataMigrationWizard.Tests
 			ord.DefineConstraint("CK_Amount", "Amount >= 0", "no refunds", true, true, false);
 			db.CreateTable(ord);
 			db.CreateRelationship("FK_Cust", "Orders", "CustomerID", "Customers", 1, 0, "buyer");
-			db.CreateView("BigOrders", "SELECT * FROM Orders WHERE Amount > 10");
+			db.CreateView("BigOrders", "SELECT * FROM Orders WHERE Amount > 10", null);
 			using (IVistaDBTable t = db.OpenTable("Customers", false, false))
 			{
 				foreach (var row in new[] { new object[] { "Ann Lee", new byte[] { 1, 2, 0, 255 } }, new object[] { "Bob", null } })

@@ -115,6 +115,7 @@ namespace DataMigrationWizard.Tests
 			var views = new DataTable();
 			new VistaDB.Provider.VistaDBDataAdapter("SELECT * FROM GetViews()", new VistaDB.Provider.VistaDBConnection(db)).Fill(views);
 			Assert.Equal("LargeOrders", views.Rows[0][0]);
+			Assert.Equal("over ten", views.Rows[0][2]);
 			db.Close();
 		}
 

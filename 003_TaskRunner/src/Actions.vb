@@ -1639,14 +1639,14 @@ Public Class Actions
                             ' Shortcuts (.lnk) and other files have separate day limits, scTDS and
                             ' scTDF, counted from the last access time. With scTDF "30", only
                             ' files last accessed more than 30 days ago are affected.
-                            If act("scDS.Checked") = True And LCase(Path.GetExtension(fl)) = ".lnk" And _
+                            If act("scDS.Checked") = True AndAlso LCase(Path.GetExtension(fl)) = ".lnk" AndAlso _
                             File.GetLastAccessTime(fl) < DateAdd(DateInterval.Day, -CInt(act("scTDS.Text")), Now()) Then
                                 If bRB = True Then
                                     Recycle(fl)
                                 Else
                                     File.Delete(fl)
                                 End If
-                            ElseIf act("scDF.Checked") = True And LCase(Path.GetExtension(fl)) <> ".lnk" And _
+                            ElseIf act("scDF.Checked") = True AndAlso LCase(Path.GetExtension(fl)) <> ".lnk" AndAlso _
                             File.GetLastAccessTime(fl) < DateAdd(DateInterval.Day, -CInt(act("scTDF.Text")), Now()) Then
                                 If act("scMove.Text") = "Delete Files" Then
                                     If bRB = True Then

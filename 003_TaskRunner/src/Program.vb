@@ -300,7 +300,7 @@ Module modMain
     Public Sub MenuTH()
         Dim myL As New clsMisc
         Try
-            Start(sAPath & "\trhelp.html")
+            myL.OpenBrowser(sAPath & "\trhelp.html")
         Catch ex As Exception
             myL.LogHndlr("ErrTrace.log", ex.Message & vbCrLf & ex.StackTrace)
             Try

@@ -10,7 +10,7 @@ Public Class frmAbout
     Private Sub lnkEml_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkEml.LinkClicked
         Dim util As New clsMisc
         Try
-            Process.Start("mailto:support@exampledev.example")
+            util.OpenBrowser("mailto:support@exampledev.example")
         Catch ex As Exception
             util.LogHndlr("ErrTrace.log", ex.Message & vbNewLine & ex.StackTrace)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation)

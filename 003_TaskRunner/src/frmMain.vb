@@ -235,7 +235,7 @@ LAbort:
 
         Try
             If sTag = "TRTskFailPop" Or sTag = "TRTskCpltPop" Then
-                Process.Start(sDPath & "\logs\TskSch.log")
+                objMsc.OpenBrowser(sDPath & "\logs\TskSch.log")
             ElseIf sTag = "TRTskRmndPop" Then
                 'do nothing
             Else

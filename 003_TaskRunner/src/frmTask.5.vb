@@ -466,11 +466,8 @@ Partial Public Class frmTask
             Next
             W.Flush()
             W.Close()
-            ' The file path is started directly, so Windows opens it with the default handler for
-            ' .html files.
-            procFolder = New Diagnostics.ProcessStartInfo(sFileLoc)
-            procFolder.WindowStyle = ProcessWindowStyle.Normal
-            Dim p As Diagnostics.Process = Diagnostics.Process.Start(procFolder)
+            ' The file is handed to the default handler for .html files.
+            Logger.OpenBrowser(sFileLoc)
         Catch Ex As Exception
             Logger.LogHndlr("ErrTrace.log", Ex.Message & vbCrLf & Ex.StackTrace)
             MsgBox(Ex.Message, MsgBoxStyle.Exclamation)

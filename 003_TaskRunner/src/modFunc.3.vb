@@ -88,6 +88,7 @@ Partial Module modFunc
                     If oboc.Item(fForm.Name & ".Top") IsNot Nothing Then
                         ' Left is read only when Top is present, so both are expected to be saved
                         ' together.
+                        fForm.StartPosition = FormStartPosition.Manual
                         fForm.Top = CType(oboc.Item(fForm.Name & ".Top"), Integer)
                         fForm.Left = CType(oboc.Item(fForm.Name & ".Left"), Integer)
                         ' Only these three windows restore their size. All others restore only

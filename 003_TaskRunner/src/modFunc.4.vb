@@ -107,12 +107,12 @@ Partial Module modFunc
         End Sub
 
         ''' <summary>
-        ''' Opens the address in the user's browser: the registered one on Windows, the one
-        ''' xdg-open starts elsewhere.
+        ''' Opens the address or document with the user's default program: the registered one on
+        ''' Windows, the one xdg-open starts elsewhere (given the path with '/').
         ''' </summary>
         Public Sub OpenBrowser(ByVal sUrl As String)
             If Environment.OSVersion.Platform = PlatformID.Unix Then
-                Process.Start(New ProcessStartInfo("xdg-open", sUrl) With {.UseShellExecute = False})
+                Process.Start(New ProcessStartInfo("xdg-open", ChrW(34) & Replace(sUrl, "\", "/") & ChrW(34)) With {.UseShellExecute = False})
             Else
                 Process.Start(sUrl)
             End If

@@ -103,11 +103,13 @@ Public Class BackupTests : Implements IDisposable
         Assert.Equal("fresh", File.ReadAllText(Path.Combine(sDest, "Fetch(Download)", "pub", "news.txt")))
 
         File.WriteAllText(Path.Combine(sRoot, "pub", "old.log"), "stale")
+        File.WriteAllText(Path.Combine(sRoot, "pub", "keep.txt"), "kept")
         RunOnDemand(NewTask("Prune", "Backup/Download/Delete", login.Concat({"bdPass.Text", cryp.Encrypt("p"), "bdType.Text", "FTP Delete", "bdFltr.Checked", True,
-                            "bdFltrs.Items", New ArrayList From {"Include:  file extension equals "".log"""},
+                            "bdFltrs.Items", New ArrayList From {"Include:  file extension equals "".log"""}, "bdClr.Checked", True,
                             "bdSrc.Items", New ArrayList From {New ListViewItem({"pub", "Folder"})}}).ToArray()))
-        Assert.Equal("", TaskRow("Prune")("Status"))
-        Assert.Equal({"news.txt"}, Directory.GetFiles(Path.Combine(sRoot, "pub")).Select(Function(f) Path.GetFileName(f)))
+        ' Two names left are taken for an empty folder; the server refuses to remove it, as it still holds them.
+        Assert.Equal({"keep.txt", "news.txt"}, Directory.GetFiles(Path.Combine(sRoot, "pub")).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        Assert.Contains("Could not delete folder: pub. Details: ", LogText("TskSch.log"))
 
         RunOnDemand(Backup("Denied", "FTP Backup", login.Concat({"bdPass.Text", cryp.Encrypt("wrong")}).ToArray()))
         Assert.Equal("Error Occured!", TaskRow("Denied")("Status"))

@@ -52,14 +52,20 @@ Public Class EmailMonitorTests
     Public Sub PopOverSslAndImapAreChecked()
         Dim cert As X509Certificate2 = MailPeer.MakeCertificate()
         ServicePointManager.ServerCertificateValidationCallback = Function(s, c, ch, e) c.GetCertHashString() = cert.GetCertHashString()
+        ' A long mailbox: the UIDL answer is longer than one TLS record, so it arrives in several reads.
+        Dim ids As String() = Enumerable.Range(1, 1500).Select(Function(i) "big-" & i.ToString("00000") & "-").ToArray()
         Try
-            Using pop As New MailPeer(False, cert, {"x1", "x2"}), imap As New MailPeer(True, Nothing, {"5", "6", "9"})
+            Using pop As New MailPeer(False, cert, ids, ids.Skip(1).ToArray()), imap As New MailPeer(True, Nothing, {"5", "6", "9"}, {"5", "6", "9"})
                 AddAccount("Secure", "POP", pop.Port, True)
                 AddAccount("Imap", "IMAP", imap.Port)
                 Dim em As New clsEM
                 em.CheckEmail()
-                Assert.Equal("Secure - 2 new message(s)", Line("Secure")("Display"))
+                Assert.Equal("Secure - 1500 new message(s)", Line("Secure")("Display"))
                 Assert.Equal("Imap - 3 new message(s)", Line("Imap")("Display"))
+                ' Every id was stored whole: one message gone on the server leaves nothing new.
+                em.CheckEmail()
+                Assert.Equal("Secure - 0 new message(s)", Line("Secure")("Display"))
+                Assert.Equal("Imap - 0 new message(s)", Line("Imap")("Display"))
             End Using
         Finally
             ServicePointManager.ServerCertificateValidationCallback = Nothing

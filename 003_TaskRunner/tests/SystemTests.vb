@@ -18,7 +18,7 @@ Public Class SystemTests
         File.WriteAllText(Path.Combine(sDesk, "new.txt"), "new")
 
         RunOnDemand(NewTask("Tidy", "Perform System Cleanup", "scIE.Checked", True, "scHist.Checked", True,
-                            "scDF.Checked", True, "scTDF.Text", "30", "scMove.Text", "Move files to:", "scFldr.Text", sKeep))
+                            "scDS.Checked", False, "scTDS.Text", "", "scDF.Checked", True, "scTDF.Text", "30", "scMove.Text", "Move files to:", "scFldr.Text", sKeep))
 
         Assert.True(File.Exists(Path.Combine(sKeep, "old.txt")))
         Assert.False(File.Exists(Path.Combine(sDesk, "old.txt")))

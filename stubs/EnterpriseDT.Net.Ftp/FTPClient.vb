@@ -113,8 +113,12 @@ Namespace EnterpriseDT.Net.Ftp
             client.CreateDirectory(sDir)
         End Sub
 
+        ''' <summary>
+        ''' Sends RMD, which the server refuses for a folder that is not empty.
+        ''' </summary>
         Public Sub RmDir(ByVal sDir As String)
-            client.DeleteDirectory(sDir)
+            Dim reply As FtpReply = client.Execute("RMD " & sDir)
+            If Not reply.Success Then Throw New FluentFTP.Exceptions.FtpCommandException(reply)
         End Sub
 
         Public Sub Delete(ByVal sFile As String)

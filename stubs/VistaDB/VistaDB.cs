@@ -184,7 +184,7 @@ namespace VistaDB.DDA
 		IVistaDBTableSchema NewTable(string tableName);
 		void CreateTable(IVistaDBTableSchema schema);
 		void CreateRelationship(string name, string foreignTable, string foreignColumns, string primaryTable, int updateIntegrity, int deleteIntegrity, string description);
-		void CreateView(string name, string sql);
+		void CreateView(string name, string sql, string description);
 		void Close();
 	}
 
@@ -640,9 +640,10 @@ namespace VistaDB.DDA
 			AddSchemaRow("relationship", foreignTable, name, foreignColumns, primaryTable, updateIntegrity.ToString(), deleteIntegrity.ToString(), description);
 		}
 
-		public void CreateView(string name, string sql)
+		public void CreateView(string name, string sql, string description)
 		{
 			Exec("CREATE VIEW " + Quote(name) + " AS " + sql);
+			AddSchemaRow("view", null, name, description);
 		}
 
 		public void Close()
@@ -705,12 +706,13 @@ namespace VistaDB.Provider
 		}
 
 		/// <summary>
-		/// Runs the SELECT on the database; GetViews() lists each view's name and SQL.
+		/// Runs the SELECT on the database; GetViews() lists each view's name, SQL and description.
 		/// </summary>
 		public int Fill(DataTable table)
 		{
 			string query = sql.Replace(" ", "").Equals("SELECT*FROMGetViews()", StringComparison.OrdinalIgnoreCase)
-				? "SELECT name AS VIEW_NAME, sql AS VIEW_DEFINITION FROM sqlite_master WHERE type='view' ORDER BY rowid" : sql;
+				? "SELECT m.name AS VIEW_NAME, m.sql AS VIEW_DEFINITION, s.V1 AS DESCRIPTION FROM sqlite_master m"
+					+ " LEFT JOIN [__VistaDBSchema] s ON s.Kind='view' AND s.Name=m.name WHERE m.type='view' ORDER BY m.rowid" : sql;
 			using (var cmd = new SQLiteCommand(query, conn.Database.Connection))
 			using (var rdr = cmd.ExecuteReader())
 				table.Load(rdr);

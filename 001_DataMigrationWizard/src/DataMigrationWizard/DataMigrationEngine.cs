@@ -273,7 +273,7 @@ namespace DataMigrationWizard
 				{
 					try
 					{
-						db.CreateView(view.Name, view.SqlState);
+						db.CreateView(view.Name, view.SqlState, view.Description);
 						addMessage("View " + view.Name + " created.");
 					}
 					catch (Exception e)

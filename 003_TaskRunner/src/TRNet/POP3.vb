@@ -144,9 +144,9 @@ Public Class POP3
         ReDim bSocketData(tcp.ReceiveBufferSize)
         Do
             'Get a message out of the socket as bSocketData...
-            st.Read(bSocketData, 0, bSocketData.Length)
+            Dim iRead As Integer = st.Read(bSocketData, 0, bSocketData.Length)
 
-            s = s & System.Text.Encoding.ASCII.GetString(bSocketData)
+            s = s & System.Text.Encoding.ASCII.GetString(bSocketData, 0, iRead)
 
             Array.Clear(bSocketData, 0, bSocketData.Length)
 

@@ -111,6 +111,18 @@ namespace DataMigrationWizard.Tests
 		public void SqlServerCeSourceMigrates()
 		{
 			Sources.MakeCe(F("books.sdf"));
+			// A picture behind an OLE header whose offset (bytes 4-7) is 0x300: what follows "BM" is kept.
+			byte[] ole = new byte[1400];
+			ole[5] = 3;
+			System.Text.Encoding.ASCII.GetBytes("PBrush").CopyTo(ole, 780);
+			System.Text.Encoding.ASCII.GetBytes("BM").CopyTo(ole, 800);
+			using (var conn = new System.Data.SqlServerCe.SqlCeConnection("Data Source = " + F("books.sdf")))
+			{
+				conn.Open();
+				var insert = new System.Data.SqlServerCe.SqlCeCommand("INSERT INTO Books VALUES (6, 1, 'Third', ?)", conn);
+				insert.Parameters.Add(new System.Data.SqlServerCe.SqlCeParameter("@c", ole));
+				insert.ExecuteNonQuery();
+			}
 
 			Assert.Equal(0, Sources.Run(dir, "-silent", "-type", "3", "-source", "books.sdf", "-destination", "books.vdb3", "-unicode").code);
 
@@ -123,7 +135,7 @@ namespace DataMigrationWizard.Tests
 			Assert.Equal("3 -1", s[1].Columns[0].Seed + " " + s[1].Columns[0].Step);
 			Assert.Contains(s[1].Indexes, x => x.Expression == "DESC(AuthorID)");
 			Assert.Equal("Authors [AuthorID] 1", string.Join("", s[1].ForeignKeys.Select(f => f.PrimaryTable + " " + f.ForeignKeyColumns + " " + f.DeleteRule)));
-			Assert.Equal(new[] { new object[] { 5, 1, "First", new byte[] { 0, 0xFF, 0x10 } }, new object[] { 4, 2, "Second", null } }, Rows(db, "Books"));
+			Assert.Equal(new[] { new object[] { 5, 1, "First", new byte[] { 0, 0xFF, 0x10 } }, new object[] { 4, 2, "Second", null }, new object[] { 6, 1, "Third", ole.Skip(800).ToArray() } }, Rows(db, "Books"));
 			db.Close();
 		}
 
@@ -149,6 +161,9 @@ namespace DataMigrationWizard.Tests
 		{
 			Assert.Contains("Using: DataMigrationWizard.exe", Sources.Run(dir, "-bogus").output);
 			Assert.Contains("-codepage number", Sources.Run(dir, "-silent", "-codepage", "x", "-type", "9").output);
+			Sources.MakeVistaDB(F("old.vdb"), null);
+			Assert.Contains("-codepage number", Sources.Run(dir, "-silent", "-source", "old.vdb", "-destination", "new.vdb3", "-codepage").output);
+			Assert.False(File.Exists(F("new.vdb3")));
 		}
 	}
 }

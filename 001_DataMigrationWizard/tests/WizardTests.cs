@@ -67,6 +67,10 @@ namespace DataMigrationWizard.Tests
 
 			var lvColumns = Field<ListView>(form.CurrentPage, "lvColumns");
 			lvColumns.Items[2].Checked = false;
+			var lvTables = Field<ListView>(form.CurrentPage, "lvTables");
+			lvTables.FocusedItem = lvTables.Items[1];
+			lvTables.Items[1].Selected = true;
+			Field<ListView>(form.CurrentPage, "lvConstraints").Items[0].Checked = false;
 			using (var edit = new ColumnEditForm(form.Engine.SourceDbStructure[0].Columns[1], form.Engine.DestinationDbStructure[0].Columns[1]))
 			{
 				edit.Show();
@@ -85,6 +89,7 @@ namespace DataMigrationWizard.Tests
 			Assert.Equal(new[] { "ID", "FullName" }, Enumerable.Range(0, t.ColumnCount).Select(i => t[i].Name));
 			using (IVistaDBTable rows = db.OpenTable("Customers", false, true))
 				Assert.Equal("Ann Lee", rows.Get(1).Value);
+			Assert.Empty(db.TableSchema("Orders").Constraints);
 			db.Close();
 		}
 

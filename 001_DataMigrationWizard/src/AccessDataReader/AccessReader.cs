@@ -68,7 +68,7 @@ namespace AccessDataReader
 			}
 			catch
 			{
-				return null;
+				throw;
 			}
 		}
 
@@ -248,7 +248,7 @@ namespace AccessDataReader
             }
 			catch
 			{
-				cols = null;
+				throw;
 			}
 			return cols;
 		}
@@ -270,7 +270,7 @@ namespace AccessDataReader
 					{
 						// An index whose name matches a foreign key is skipped, since the key is
 						// rebuilt separately.
-						DataRow[]	fkRow	= fkTbl.Select("FK_NAME = '" + Convert.ToString(row["INDEX_NAME"]) + "'");
+						DataRow[]	fkRow	= fkTbl.Select("FK_NAME = '" + Convert.ToString(row["INDEX_NAME"]).Replace("'", "''") + "'");
 		
 						if (fkRow.Length == 0)
 						{
@@ -313,7 +313,7 @@ namespace AccessDataReader
 			}
 			catch
 			{
-				return null;
+				throw;
 			}
 		}
 
@@ -417,7 +417,7 @@ namespace AccessDataReader
 			}
 			catch
 			{
-				return null;
+				throw;
 			}
 
 		}
@@ -471,7 +471,7 @@ namespace AccessDataReader
             }
 			catch
 			{
-				return null;
+				throw;
 			}
 		}
 

@@ -570,7 +570,7 @@ namespace DataMigrationWizard
         {
             int i = e.Item.Index;
             bool check = e.Item.Checked;
-            if (lvConstraints.FocusedItem != null)
+            if (lvTables.FocusedItem != null)
                 ds[lvTables.FocusedItem.Index].Constraints[i].Checked = check;
         }
 

@@ -97,8 +97,9 @@ namespace DataMigrationWizard {
                 }
 			} catch {
 				// Reached when an option is last with no value after it, or when a number does not
-				// parse. Options after the failing one are not read.
+				// parse. Help is shown and nothing is migrated.
 				ShowHelp();
+				return;
 			}
 
 			// The interactive form receives none of the options parsed above.

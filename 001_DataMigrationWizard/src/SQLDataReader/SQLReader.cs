@@ -32,6 +32,7 @@ namespace SQLDataReader {
 		/// Calls to close database after data access.
 		/// </summary>
 		public void CloseDatabase() {
+			this.conn.Close();
 		}
 
 		/// <summary>
@@ -50,8 +51,8 @@ namespace SQLDataReader {
 				dataAdap.Fill(tbl);
 				return new SQLTableReader(tbl, this.removeHeaders);
 			} catch {
-				// Every failure yields null rather than an exception, so callers must check.
-				return null;
+				// A failure is passed on to the caller.
+				throw;
 			}
 		}
 
@@ -117,6 +118,7 @@ namespace SQLDataReader {
 				// "dbo.Orders" with "dbo" gives "Orders".
 				string tblName = tableName.Remove(0, schemaName.Length + 1);
 				cmd.Parameters.Add(new SqlParameter("@table_name", tblName));
+				cmd.Parameters.Add(new SqlParameter("@table_schema", schemaName));
 				SqlDataAdapter dataAdap = new SqlDataAdapter(cmd);
 				dataAdap.Fill(tbl);
 				// Collects information about indexes.
@@ -248,7 +250,7 @@ namespace SQLDataReader {
 					// Lookup failures are swallowed, leaving null, so a column still loads without
 					// its description.
 					try {
-						SqlCommand descComm = new SqlCommand("SELECT VALUE FROM ::fn_listextendedproperty(NULL,'schema',@schemaName,'table',@tableName,'column',@columnName)", this.conn);
+						SqlCommand descComm = new SqlCommand("SELECT VALUE FROM ::fn_listextendedproperty('MS_Description','schema',@schemaName,'table',@tableName,'column',@columnName)", this.conn);
 						descComm.CommandType = CommandType.Text;
 						descComm.Parameters.Add(new SqlParameter("@schemaName", schemaName));
 						descComm.Parameters.Add(new SqlParameter("@tableName", DBStructure.TableStructure.GetShortTableName(tblName)));
@@ -260,8 +262,8 @@ namespace SQLDataReader {
 					// Caption of column
 					string colCaption = null;
 					try {
-						// Only the property named 'Caption' is read. The NULL name above lists all
-						// properties, and ExecuteScalar takes the first one.
+						// Only the property named 'Caption' is read, as the description above reads
+						// only 'MS_Description'.
 						SqlCommand captionComm = new SqlCommand("SELECT VALUE FROM ::fn_listextendedproperty('Caption','schema',@schemaName,'table',@tableName,'column',@columnName)", this.conn);
 						captionComm.Parameters.Add(new SqlParameter("@schemaName", schemaName));
 						captionComm.Parameters.Add(new SqlParameter("@tableName", DBStructure.TableStructure.GetShortTableName(tblName)));
@@ -453,8 +455,10 @@ namespace SQLDataReader {
 				} catch {
 					throw;
 				} finally {
-					// Closes reader
-					rdr.Close();
+					// Closes reader, if the query made one
+					if(rdr != null) {
+						rdr.Close();
+					}
 					if(this.callBack != null) {
 						this.callBack(QueryTimePart, "Loaing views information...");
 					}

@@ -73,7 +73,7 @@ namespace SQLDataReader {
 				byte[] offset = new byte[4];
 				System.Array.Copy(blob, 4, offset, 0, 4);
 				// Calculating offset value
-				int offsetValue = (int)(offset[0] | offset[1] | offset[2] | offset[3]) + 1;
+				int offsetValue = (offset[0] | offset[1] << 8 | offset[2] << 16 | offset[3] << 24) + 1;
 				// Reading first 512 bytes
 				byte[] bytes512first = new byte[512];
 				// Throws when fewer than 512 bytes follow the offset. The catch then returns the

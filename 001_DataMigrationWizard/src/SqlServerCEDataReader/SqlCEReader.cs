@@ -79,17 +79,17 @@ namespace SqlServerCEDataReader
                 }
                 finally
                 {
-                    reader.Close();
+                    if (reader != null)
+                        reader.Close();
                 }
 
-                // Progress uses integer division before multiplying. With 3 tables it reports 33,
-                // 66 and 99, and with more than 100 tables every step reports 0. An empty list
-                // skips the loop, so rscount is never used as a zero divisor.
+                // Progress multiplies before dividing. With 3 tables it reports 33, 66 and 100. An
+                // empty list skips the loop, so rscount is never used as a zero divisor.
                 for (int i = 0, rscount = tableNamesList.Count; i < rscount; i++)
                 {
                     string tableName = tableNamesList[i].ToString();
                     if (callBack != null)
-                        callBack(100 / rscount * (i + 1), string.Format("Loading schema of table {0}", tableName));
+                        callBack(100 * (i + 1) / rscount, string.Format("Loading schema of table {0}", tableName));
                     TableStructure tableStructure = GetTableStructure(tableName);
                     if (tableStructure != null)
                         tablesList.Add(tableStructure);
@@ -266,9 +266,9 @@ namespace SqlServerCEDataReader
             }
             catch
             {
-                // Any failure yields null instead of an array, and the finally block still closes
-                // the connection.
-                return null;
+                // A failure is passed on to the caller, and the finally block still closes the
+                // connection.
+                throw;
             }
             finally
             {
@@ -363,8 +363,8 @@ namespace SqlServerCEDataReader
             }
             catch
             {
-                // Any failure yields null instead of an array.
-                return null;
+                // A failure is passed on to the caller.
+                throw;
             }
         }
 
@@ -420,7 +420,7 @@ namespace SqlServerCEDataReader
             try
             {
                 // The whole table is loaded into a DataTable before the reader is returned, so
-                // memory use grows with the table's size. Failures return null.
+                // memory use grows with the table's size. Failures are passed on to the caller.
                 SqlCeCommand command = new SqlCeCommand("SELECT * FROM [" + tableName.Replace("]", "]]") + "]", connection);
                 SqlCeDataAdapter dap = new SqlCeDataAdapter(command);
                 DataTable columnsDataTable = new DataTable();
@@ -429,7 +429,7 @@ namespace SqlServerCEDataReader
             }
             catch
             {
-                return null;
+                throw;
             }
         }
         #endregion

@@ -97,7 +97,9 @@ namespace VistaDBReader
 				throw e;
 			}
 			catch
-			{}
+			{
+				throw;
+			}
 			return null;
 		}
 

@@ -40,7 +40,7 @@ namespace VistaDBReader
 			}
 			catch
 			{
-				return;
+				throw;
 			}
 		}
 

@@ -79,13 +79,18 @@ namespace TRInstall
 					// Migration runs only when an old .vdb exists and no .vdb3 exists yet, so
 					// running install again never overwrites migrated data. The process is awaited
 					// so the old .vdb is not deleted by the cleanup below while it is still being
-					// read.
+					// read, and a failed migration stops the install with the old .vdb kept.
 					if (File.Exists(sUnDir + "\\TRunner.vdb") & !File.Exists(sUnDir + "\\TRunner.vdb3"))
 					{
 						string sMigration = sUnDir + "\\DMW\\DataMigrationWizard.exe";
 						p = Process.Start(sMigration, "/silent /source \"" + sUnDir + "\\TRunner.vdb\" /destination \"" + sUnDir + "\\TRunner.vdb3\"");
 						p.WaitForExit();
+						bool bMigrated = p.ExitCode == 0 & File.Exists(sUnDir + "\\TRunner.vdb3");
 						p.Dispose();
+						if (!bMigrated)
+						{
+							throw new Exception("The old database could not be migrated. It was left in place.");
+						}
 					}
 					if (Directory.Exists(sUnDir))
 					{
@@ -118,13 +123,16 @@ namespace TRInstall
 					}
 					try
 					{
-						// CreateSubKey makes sure the Run key exists, so the OpenSubKey calls
-						// after it do not return null.
-						Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\\Microsoft\\Windows\\CurrentVersion\\Run");
+						// CreateSubKey makes sure the Run key exists, so the OpenSubKey call
+						// after it does not return null.
+						Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\\Microsoft\\Windows\\CurrentVersion\\Run").Close();
 						// Deleting the value and then setting it again leaves exactly one entry
 						// that points at the current install folder.
-						Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\Microsoft\\Windows\\CurrentVersion\\Run", true).DeleteValue("TRunner", false);
-						Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\Microsoft\\Windows\\CurrentVersion\\Run", true).SetValue("TRunner", "\"" + sUnDir + "\\TRunner.exe\"");
+						using (Microsoft.Win32.RegistryKey runKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\Microsoft\\Windows\\CurrentVersion\\Run", true))
+						{
+							runKey.DeleteValue("TRunner", false);
+							runKey.SetValue("TRunner", "\"" + sUnDir + "\\TRunner.exe\"");
+						}
 						// sArg[1] to sArg[4] are "/1" to turn on desktop, quick launch, program
 						// menu and launch-after-install, in that order.
 						if (Operators.CompareString(sArg[1], "/1", false) == 0 && Directory.Exists(sDsktpFldr))
@@ -142,6 +150,7 @@ namespace TRInstall
 							desktopLink.WindowStyle = ProcessWindowStyle.Normal;
 							desktopLink.Save();
 							desktopLink = null;
+							w.Dispose();
 						}
 					}
 					catch (Exception exc3)
@@ -170,6 +179,7 @@ namespace TRInstall
 							quickLaunchLink.WindowStyle = ProcessWindowStyle.Normal;
 							quickLaunchLink.Save();
 							quickLaunchLink = null;
+							w.Dispose();
 						}
 					}
 					catch (Exception exc4)
@@ -285,8 +295,11 @@ namespace TRInstall
 						{
 							Interaction.MsgBox("An instance of TaskRunner is currently running.\n\nPLEASE CLOSE TaskRunner BEFORE continuing. Once you have exited the program, click OK.", MsgBoxStyle.Critical, "TaskRunner");
 						}
-						Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\\Microsoft\\Windows\\CurrentVersion\\Run");
-						Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\Microsoft\\Windows\\CurrentVersion\\Run", true).DeleteValue("TRunner", false);
+						Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\\Microsoft\\Windows\\CurrentVersion\\Run").Close();
+						using (Microsoft.Win32.RegistryKey runKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\\Microsoft\\Windows\\CurrentVersion\\Run", true))
+						{
+							runKey.DeleteValue("TRunner", false);
+						}
 						// The menu folder must be worked out exactly as install does it, or the
 						// shortcuts would be left behind.
 						if (Operators.CompareString(sMenuDir, "", false) == 0)
@@ -306,9 +319,18 @@ namespace TRInstall
 							for (int j = 0; j < asMenuFiles.Length; j++)
 							{
 								sFile = asMenuFiles[j];
-								// No per-file catch here. The first failure skips every step
-								// below, including the file cleanup.
-								File.Delete(sFile);
+								// A link that cannot be deleted is reported, and the steps below
+								// still run.
+								try
+								{
+									File.Delete(sFile);
+								}
+								catch (Exception exc11)
+								{
+									ProjectData.SetProjectError(exc11);
+									sLogFile += "Could not delete " + sFile + ".\r\n";
+									ProjectData.ClearProjectError();
+								}
 							}
 							// The folder is removed only when empty, so a subfolder that someone
 							// added keeps it in place.

@@ -82,14 +82,25 @@ namespace TRInstall.Tests
 		[Fact]
 		public void InstallMigratesTheOldDatabase()
 		{
-			foreach (string f in new[] { "DataMigrationWizard.exe", "VistaDB.dll", "System.Data.SqlServerCe.dll", "System.Data.SQLite.dll", "System.Data.SQLite.dll.config" })
-				File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, f), Path.Combine(inst, "DMW", f));
+			string[] tool = { "DataMigrationWizard.exe", "VistaDB.dll", "System.Data.SqlServerCe.dll", "System.Data.SQLite.dll", "System.Data.SQLite.dll.config" };
+			File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, tool[0]), Path.Combine(inst, "DMW", tool[0]));
 			IVistaDBDatabase db = VistaDBEngine.CreateDatabase(Path.Combine(inst, "TRunner.vdb"), null, 1033, false, "", 4);
 			IVistaDBTableSchema schema = db.NewTable("tblTS");
 			schema.AddColumn("ItmNm", VistaDBType.NVarChar, 50, 0);
 			db.CreateTable(schema);
 			using (IVistaDBTable t = db.OpenTable("tblTS", false, false)) { t.Insert(); t.Put(0, "Backup"); t.Post(); }
 			db.Close();
+
+			// Without its libraries the tool fails: the install stops with a message and the old database stays.
+			using (Process p = Start("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TRInstall.exe") + "\" /install /0 /0 /0 /0 \"" + inst + ";\""))
+			{
+				bool ended = p.WaitForExit(15000);
+				if (!ended) p.Kill();
+				Assert.False(ended, "the failed migration should be reported in a box");
+			}
+			Assert.True(File.Exists(Path.Combine(inst, "TRunner.vdb")));
+			foreach (string f in tool.Skip(1))
+				File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, f), Path.Combine(inst, "DMW", f));
 
 			RunInstaller("/install /0 /0 /0 /0 \"" + inst + ";\"");
 

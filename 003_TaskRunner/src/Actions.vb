@@ -59,7 +59,7 @@ Public Class Actions
 #End Region
 
     'declare api
-    Private Declare Function SHEmptyRecycleBin Lib "shell32.dll" Alias "SHEmptyRecycleBinA" (ByVal hwnd As IntPtr, ByVal pszRootPath As String, ByVal dwFlags As Long) As Long
+    Private Declare Function SHEmptyRecycleBin Lib "shell32.dll" Alias "SHEmptyRecycleBinA" (ByVal hwnd As IntPtr, ByVal pszRootPath As String, ByVal dwFlags As Integer) As Integer
     Dim SHERB_NOCONFIRMATION As Long = &H1
     Dim SHERB_NOPROGRESSUI As Long = &H2
     Dim SHERB_NOSOUND As Long = &H4
@@ -68,6 +68,7 @@ Public Class Actions
     Private Declare Function FindFirstUrlCacheGroup Lib "wininet.dll" (ByVal dwFlags As Int32, ByVal dwFilter As Int32, ByRef lpSearchCondition As Int32, ByVal dwSearchCondition As Int32, ByRef lpGroupId As Date, ByRef lpReserved As Int32) As Int32
     Private Declare Function FindNextUrlCacheGroup Lib "wininet.dll" (ByVal hFind As Int32, ByRef lpGroupId As Date, ByRef lpReserved As Int32) As Int32
     Private Declare Function DeleteUrlCacheGroup Lib "wininet.dll" (ByVal sGroupID As Date, ByVal dwFlags As Int32, ByRef lpReserved As Int32) As Int32
+    Private Declare Function FindCloseUrlCache Lib "wininet.dll" (ByVal hEnumHandle As IntPtr) As Boolean
     Private Const ChunkSize As Integer = 1
     Private Const BUFFERSIZE As Integer = 2048
     Private Const CACHGROUP_SEARCH_ALL As Int32 = &H0
@@ -129,7 +130,9 @@ Public Class Actions
             Else
                 i = Shell(pName & ChrW(34) & act("roFile.Text") & ChrW(34), AppWinStyle.NormalFocus)
             End If
-            ' Shell returns the new process ID, and this loop maps it back to a Process object.
+            ' Shell returns the new process ID, and this loop maps it back to a Process object. A
+            ' handler that has already exited, e.g. after handing the file to a running instance,
+            ' leaves TRProcess Nothing.
             For Each gProc In Process.GetProcesses
                 If gProc.Id = i Then
                     TRProcess = Process.GetProcessById(gProc.Id)
@@ -139,7 +142,8 @@ Public Class Actions
         End If
 
         ' "Low" sets BelowNormal. Any other text keeps the default priority.
-        If act("cboPri.Text") = "Low" Then
+        If TRProcess Is Nothing Then
+        ElseIf act("cboPri.Text") = "Low" Then
             TRProcess.PriorityClass = ProcessPriorityClass.BelowNormal
         ElseIf act("cboPri.Text") = "Normal" Then
             TRProcess.PriorityClass = ProcessPriorityClass.Normal
@@ -676,6 +680,8 @@ Public Class Actions
                         Catch ex As Exception
                             misc.LogHndlr("ErrTrace.log", ex.Message & vbNewLine & ex.StackTrace)
                             sErr &= "Could not download: " & filpth & ". Details: " & ex.Message & vbNewLine
+                            If Not (strmTo Is Nothing) Then strmTo.Close()
+                            If Not (strmFrom Is Nothing) Then strmFrom.Close()
                         End Try
                     ElseIf sType = "FTP Download" Then
                         Try
@@ -912,6 +918,7 @@ Public Class Actions
                 strmZipOut = Nothing
             End If
             hTsk = Nothing
+            If Not (ftp Is Nothing) Then ftp.QuitImmediately()
             ftp = Nothing
             ftpEntry = Nothing
             fls = Nothing
@@ -1315,6 +1322,7 @@ Public Class Actions
         ' The upper bound is 2048*16/32+1-1 = 1024, so the buffer holds 1025 bytes.
         Dim bBuffer As Byte() = New Byte(2048 * 16 / 32 + 1 - 1) {}
         Dim utils As New clsMisc
+        Dim stReader As FileStream = Nothing
         Try
             ' Entry names follow the layout of an unzipped backup. FTP downloads keep their
             ' relative remote path, web downloads keep just the file name, and local files use the
@@ -1329,7 +1337,7 @@ Public Class Actions
             Else
                 sEntry = Replace(fl, ":\", "-Drive\")
             End If
-            Dim stReader As New FileStream(fl, FileMode.Open, FileAccess.Read)
+            stReader = New FileStream(fl, FileMode.Open, FileAccess.Read)
             Dim stEntry As New ICSharpCode.SharpZipLib.Zip.ZipEntry(sEntry)
             stZip.PutNextEntry(stEntry)
             ' The first read sits outside the loop, so an empty file still gets a zip entry. The
@@ -1347,6 +1355,7 @@ Public Class Actions
         Catch ex As Exception
             utils.LogHndlr("ErrTrace.log", ex.Message & vbNewLine & ex.StackTrace)
             sErr &= "Could not zip: " & fl & ". Details: " & ex.Message & vbNewLine
+            If Not (stReader Is Nothing) Then stReader.Close()
         End Try
         utils.Dispose()
     End Sub
@@ -1752,6 +1761,7 @@ Public Class Actions
                             Exit Function
                         End If
                     Loop Until Err.LastDllError = ERROR_FILE_NOT_FOUND
+                    FindCloseUrlCache(New IntPtr(SFind))
                 End If
             ElseIf sType = "History" Then
                 Dim Urls As New TRUtils.ClearHist.UrlHistoryClass
@@ -1769,7 +1779,7 @@ Public Class Actions
             ' The first call passes a null buffer only to learn the size needed, returned in
             ' lpdwCacheEntryInfoBufferSize. The buffer is then allocated and the call repeated.
             enumHandle = FindFirstUrlCacheEntry(sETyp, IntPtr.Zero, lpdwCacheEntryInfoBufferSize)
-            If Not enumHandle.Equals(IntPtr.Zero) And Marshal.GetLastWin32Error() = ERROR_NO_MORE_ITEMS Then
+            If enumHandle.Equals(IntPtr.Zero) And Marshal.GetLastWin32Error() = ERROR_NO_MORE_ITEMS Then
                 Exit Function
             End If
             bCount = lpdwCacheEntryInfoBufferSize
@@ -1807,6 +1817,7 @@ Public Class Actions
                 End If
             Loop
             Marshal.FreeHGlobal(lpdwbuffer)
+            FindCloseUrlCache(enumHandle)
             ' Whatever the cache API left in the folder is deleted directly. The kernel32
             ' DeleteFile reports failure through its return value, not through an exception.
             For Each fl As String In Directory.GetFiles(sSub)
@@ -1837,7 +1848,7 @@ Public Class Actions
                         sErr &= "Could not delete: " & f & ". Details: " & ex.Message & vbNewLine
                     End Try
                 Next
-                Call IESubFolders(subDir)
+                sErr &= IESubFolders(subDir)
                 If Directory.GetFiles(subDir).Length = 0 And Directory.GetDirectories(subDir).Length = 0 Then
                     Try
                         Directory.Delete(subDir)

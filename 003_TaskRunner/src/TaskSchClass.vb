@@ -52,12 +52,14 @@ Partial Public Class clsTS
                                 End If
 
                                 'update task queue
-                                With dr
-                                    .Item("Status") = "Active"
-                                    ' RunTask reads this slot number to know which thrTsk and
-                                    ' prcTsk entries belong to its task.
-                                    .Item("Thread") = iVal
-                                End With
+                                SyncLock dtTasks
+                                    With dr
+                                        .Item("Status") = "Active"
+                                        ' RunTask reads this slot number to know which thrTsk and
+                                        ' prcTsk entries belong to its task.
+                                        .Item("Thread") = iVal
+                                    End With
+                                End SyncLock
 
                                 'start a thread for the task
                                 thrTsk(iVal) = New BGWThread(AddressOf RunTask)
@@ -94,7 +96,7 @@ Partial Public Class clsTS
             Try
                 ' Marking the row Done with error text passes it to TaskHndlr as a failure. Any
                 ' error in this step is swallowed, so the original error is the one logged.
-                With GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & sTsk & "'")
+                With GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & Replace(sTsk, "'", "''") & "'")
                     .Item("Status") = "Done"
                     .Item("Display") = "Error Occured!"
                     .Item("Error") = ex.Message
@@ -168,7 +170,7 @@ Partial Public Class clsTS
                         sFAct = "failed."
                         ' Only ping tasks set sTDtl. The ping result text then goes into the
                         ' success log and the completion e-mail.
-                        sTDtl = CStr(GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & sTskNm & "'")("TskDtl"))
+                        sTDtl = CStr(GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & Replace(sTskNm, "'", "''") & "'")("TskDtl"))
                     Else
                         sSucf = "completed successfully."
                         sFAct = "encountered errors."
@@ -269,7 +271,9 @@ Partial Public Class clsTS
                     sTDtl = ""
 
                     'remove task from task queue
-                    dtTasks.Select("TskNm='" & sTskNm & "'")(0).Delete()
+                    SyncLock dtTasks
+                        dtTasks.Select("TskNm='" & Replace(sTskNm, "'", "''") & "'")(0).Delete()
+                    End SyncLock
 
                     'update notify icon tooltip
                     myMisc.UpdateNIC()
@@ -301,25 +305,28 @@ Partial Public Class clsTS
         Dim dr As DataRow
 
         Try
-            'get next task
-            dr = CType(GetTasks(GetTaskTypes.GetFirstRow, "Status='Active'"), DataRow)
+            ' The row is taken and marked Running under the lock, so two task threads started in
+            ' quick succession each take a different Active row.
+            SyncLock dtTasks
+                'get next task
+                dr = CType(GetTasks(GetTaskTypes.GetFirstRow, "Status='Active'"), DataRow)
 
-            'If there is no active task then exit
-            If dr Is Nothing Then
-                ' RunTask takes the first row whose status is 'Active', not a row by name. The row
-                ' TaskSch just set up must still be Active when this thread reaches it.
-                Exit Try
-            End If
+                'If there is no active task then exit
+                If dr Is Nothing Then
+                    ' RunTask takes the first row whose status is 'Active', not a row by name.
+                    Exit Try
+                End If
 
-            'get task info
-            With dr
-                sTskNm = CStr(.Item("TskNm"))
-                iTrd = CInt(.Item("Thread"))
-                ' Running replaces Active, so this row is not picked up again as the next task to
-                ' start.
-                .Item("Status") = "Running"
-                .Item("Started") = Now
-            End With
+                'get task info
+                With dr
+                    sTskNm = CStr(.Item("TskNm"))
+                    iTrd = CInt(.Item("Thread"))
+                    ' Running replaces Active, so this row is not picked up again as the next task
+                    ' to start.
+                    .Item("Status") = "Running"
+                    .Item("Started") = Now
+                End With
+            End SyncLock
 
             'update notify icon tooltip
             myMisc.UpdateNIC()
@@ -329,7 +336,7 @@ Partial Public Class clsTS
             ' disposed.
             Try
                 'log task start time
-                myMisc.LogHndlr("TskSch.log", "The Task: """ & sTskNm & """" & " was started " & GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & sTskNm & "'")("RunType"))
+                myMisc.LogHndlr("TskSch.log", "The Task: """ & sTskNm & """" & " was started " & GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & Replace(sTskNm, "'", "''") & "'")("RunType"))
 
                 'get task details
                 tsk = CType(dbTsk.DeSer("Tsk(" & sTskNm & ")", "Objs"), Hashtable)
@@ -338,18 +345,18 @@ Partial Public Class clsTS
                 RunAct(tsk, iTrd)
             Catch ex As Threading.ThreadAbortException
                 sDisp = "Canceled."
-                With GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & sTskNm & "'")
+                With GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & Replace(sTskNm, "'", "''") & "'")
                     .Item("Display") = sDisp
                     .Item("Error") = "Thread was being aborted."
                 End With
             Catch ex As Exception
-                If tsk.Item("cboAct.Text") = "Run Executable/Open File" Then
+                If dr.Item("TskAct") = "Run Executable/Open File" Then
                     sDisp = "Failed to Run!"
                 Else
                     sDisp = "Error Occured!"
                 End If
 
-                With GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & sTskNm & "'")
+                With GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & Replace(sTskNm, "'", "''") & "'")
                     .Item("Display") = sDisp
                     .Item("Error") = ex.Message
                 End With
@@ -363,18 +370,18 @@ Partial Public Class clsTS
             ' On .NET Framework a ThreadAbortException is raised again at the end of the inner
             ' catch. A cancel therefore also lands here and writes the same Canceled values.
             sDisp = "Canceled."
-            With GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & sTskNm & "'")
+            With GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & Replace(sTskNm, "'", "''") & "'")
                 .Item("Display") = sDisp
                 .Item("Error") = "Thread was being aborted."
             End With
         Catch ex As Exception
-            If tsk.Item("cboAct.Text") = "Run Executable/Open File" Then
+            If dr.Item("TskAct") = "Run Executable/Open File" Then
                 sDisp = "Failed to Run!"
             Else
                 sDisp = "Error Occured!"
             End If
 
-            With GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & sTskNm & "'")
+            With GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & Replace(sTskNm, "'", "''") & "'")
                 .Item("Display") = sDisp
                 .Item("Error") = ex.Message
             End With
@@ -382,7 +389,9 @@ Partial Public Class clsTS
 
         Try
             'set task to done and flag that thread is done
-            GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & sTskNm & "'")("Status") = "Done"
+            SyncLock dtTasks
+                GetTasks(GetTaskTypes.GetFirstRow, "TskNm='" & Replace(sTskNm, "'", "''") & "'")("Status") = "Done"
+            End SyncLock
             thrTsk(iTrd) = Nothing
         Catch ex As Threading.ThreadAbortException
         Catch ex As Exception
@@ -401,12 +410,14 @@ Partial Public Class clsTS
 
         If tsk.Item("cboAct.Text") = "Run Executable/Open File" Then
             prcTsk(t) = myAct.RunFile(tsk)
-            ' With roWeb set, the program runs for roTim seconds and is then killed; e.g. a value
-            ' of 30 gives a 30000 ms sleep. Otherwise the thread waits for the program to exit,
-            ' and the slot stays busy for that whole time.
-            If CBool(tsk.Item("roWeb.Checked")) Then
+            ' With roWeb set, the program runs for roTim seconds and is then killed if it is still
+            ' running; e.g. a value of 30 gives a 30000 ms sleep. Otherwise the thread waits for the
+            ' program to exit, and the slot stays busy for that whole time. A handler that has
+            ' already ended leaves no process to wait for.
+            If prcTsk(t) Is Nothing Then
+            ElseIf CBool(tsk.Item("roWeb.Checked")) Then
                 Threading.Thread.Sleep(CInt(tsk.Item("roTim.Text")) * 1000)
-                prcTsk(t).Kill()
+                If Not prcTsk(t).HasExited Then prcTsk(t).Kill()
             Else
                 prcTsk(t).WaitForExit()
             End If

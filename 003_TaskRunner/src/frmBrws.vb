@@ -161,7 +161,15 @@ Public Class frmBrws
     Private Sub lvwBrws_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvwBrws.DoubleClick
         If lvwBrws.FocusedItem.SubItems.Item(1).Text = 0 Then
             alPath.Add(lvwBrws.FocusedItem.Text)
-            FTPFill(GetPath())
+            Try
+                FTPFill(GetPath())
+            Catch ex As Exception
+                ' A folder the server refuses is left out of the path, and its parent is listed again.
+                lvwBrws.EndUpdate()
+                alPath.RemoveAt(alPath.Count - 1)
+                MsgBox("Could not open the folder. Details: " & ex.Message, MsgBoxStyle.Exclamation)
+                FTPFill(GetPath())
+            End Try
         Else 'File
             ' The selected file path has no leading slash: "pub/docs/a.txt", or just "a.txt"
             ' at the root.
@@ -381,7 +389,7 @@ Public Class frmBrws
                 ' A saved layout that no longer matches the form's types is deleted and the
                 ' restore is tried once more. Any other error is rethrown with its message
                 ' only.
-                If LCase(ez.InnerException.Message) Like "type is not resolved for member*" Then
+                If ez.InnerException IsNot Nothing AndAlso LCase(ez.InnerException.Message) Like "type is not resolved for member*" Then
                     tmpDB.RunSQL("DELETE FROM tblObjs WHERE LOWER(ObjNm)='browse'", True)
                     tmpSR.Restore("Browse", Me)
                 Else
@@ -473,5 +481,7 @@ Public Class frmBrws
         ' The layout is saved on every close, including Cancel and a failed load.
         tmpSR.Save("Browse", Me)
         tmpSR.Dispose()
+        ' The FTP connection goes with the form.
+        If ftp IsNot Nothing Then ftp.QuitImmediately()
     End Sub
 End Class

@@ -277,7 +277,7 @@ Public Class frmEml
                 GoTo xExit
             End If
 
-            If MsgBox("Are you sure you want to delete the selected Item(s)?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Confirm Delete") = MsgBoxResult.No Then Exit Sub
+            If MsgBox("Are you sure you want to delete the selected Item(s)?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Confirm Delete") = MsgBoxResult.No Then GoTo xExit
 
             ' Each account is removed from three tables. In tblObjs its name is stored wrapped as
             ' eml(name). Each row is deleted separately, so an error partway leaves earlier
@@ -331,9 +331,11 @@ xExit:
 
         If lvwEml.Items.Count = 0 Then
             mnuRun.Enabled = False
+            ctmRun.Enabled = False
             tbbRun.Enabled = False
         Else
             mnuRun.Enabled = True
+            ctmRun.Enabled = True
             tbbRun.Enabled = True
         End If
 

@@ -201,6 +201,9 @@ LAbort:
         Try
             objIcn = New Bitmap(myMain.GetType, "runner24.ico")
 
+            ' The previous notification is released when the next one is made, not while it is
+            ' still shown.
+            If ntfy IsNot Nothing Then ntfy.Dispose()
             ntfy = New NotificationWindow
             With ntfy
                 .Blend = New VbPowerPack.BlendFill(VbPowerPack.BlendStyle.Vertical, System.Drawing.Color.FromArgb(CType(166, Byte), CType(202, Byte), CType(240, Byte)), System.Drawing.Color.White)
@@ -216,7 +219,6 @@ LAbort:
         End Try
 
         If Not objIcn Is Nothing Then objIcn.Dispose()
-        If ntfy IsNot Nothing Then ntfy.Dispose()
 
     End Sub
 

@@ -74,27 +74,30 @@ Public Class frmSD
             ''wait for tasks to finish
             If dtTasks.Rows.Count > 0 Then
                 Dim strRow As String
-                Me.WindowState = FormWindowState.Normal
+                Me.Invoke(New MethodInvoker(Sub() Me.WindowState = FormWindowState.Normal))
                 ' Polls once a second until no task is Queued, Active or Running. This blocks only
                 ' the background thread.
                 While 1 = 1
                     strRow = CStr(myTS.GetTasks(modFunc.clsTS.GetTaskTypes.GetFirstName, "Status IN ('Queued','Active','Running')"))
                     If strRow Is Nothing Then Exit While
-                    lblTsk.Text = strRow
+                    Me.Invoke(New MethodInvoker(Sub() lblTsk.Text = strRow))
                     Threading.Thread.Sleep(1000)
                 End While
             End If
 
             ' The countdown is skipped only when Tag is -1 and no running task was ever shown,
             ' because lblTsk keeps "None" then. Otherwise the loop counts 5, 4, 3, 2, 1, giving
-            ' the user five seconds to change the choice or cancel.
+            ' the user five seconds to change the choice or cancel. The controls are changed on
+            ' the form's own thread, where the Abort button reads them.
             If Not (Me.Tag = -1 And lblTsk.Text = "None") Then
                 'show form
-                Me.WindowState = FormWindowState.Normal
-                lblTsk.Text = "None"
-                btnAbort.Text = "Cancel Shutdown"
+                Me.Invoke(New MethodInvoker(Sub()
+                                                Me.WindowState = FormWindowState.Normal
+                                                lblTsk.Text = "None"
+                                                btnAbort.Text = "Cancel Shutdown"
+                                            End Sub))
                 For intCnt = 5 To 1 Step -1
-                    lblSts.Text = "TaskRunner will exit in... " & CStr(intCnt)
+                    Me.Invoke(New MethodInvoker(Sub() lblSts.Text = "TaskRunner will exit in... " & CStr(intCnt)))
                     System.Threading.Thread.Sleep(1000)
                 Next
             End If

@@ -179,7 +179,7 @@ Public Class frmSch
                     myDB.RunSQL("UPDATE tblTS SET Status='Aborting...' WHERE LOWER(" & _
                         "ItmNm)='" & Replace(LCase(lvwInfo.Text), "'", "''") & "'", True)
                     If Not IsNothing(mySch) Then mySch.ItemRefresh(lvwInfo.Text)
-                    dRow = myTS.GetTasks(clsTS.GetTaskTypes.GetFirstRow, "TskNm='" & lvwInfo.Text & "'")
+                    dRow = myTS.GetTasks(clsTS.GetTaskTypes.GetFirstRow, "TskNm='" & Replace(lvwInfo.Text, "'", "''") & "'")
                     If Not (IsNothing(dRow)) Then
                         If dRow("Status") = "Running" Or dRow("Status") = "Active" Then
                             If Not (IsNothing(prcTsk(dRow("Thread")))) Then

@@ -36,6 +36,11 @@ Partial Public Class frmTask
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            ' The HTML preview left for the viewer goes with the editor.
+            Try
+                If sPrvFile IsNot Nothing Then IO.File.Delete(sPrvFile)
+            Catch
+            End Try
         End If
         ' This runs on both paths so the base Form still releases its window handle and child
         ' controls.

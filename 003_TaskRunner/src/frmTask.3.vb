@@ -705,14 +705,15 @@ Partial Public Class frmTask
 			Misc.LogHndlr("ErrTrace.log", ex.Message & vbNewLine & _
 			ex.StackTrace)											' Log the error in ErrTrace.log
 			MsgBox(ex.Message, MsgBoxStyle.Exclamation)				' Display error message
+		Finally														' Every path, the Returns too,
+			DB.Dispose()												' releases resources.
+			Misc.Dispose()
 		End Try
 
 		' Execution reaches this point only after a caught exception, since every other path
 		' returns earlier. The function then ends without a Return and yields False, the default
 		' for Boolean.
 		ht = Nothing												' Unset Hashtable.
-		DB.Dispose()													' Release resources.
-		Misc.Dispose()
 	End Function
 
 #End Region

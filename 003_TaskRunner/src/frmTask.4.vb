@@ -142,7 +142,7 @@ Partial Public Class frmTask
 
     ''' <summary>
     ''' Adds folders as "Folder" (own files only) or "Full" (with subfolders). If SrcCleanup throws
-    ''' for any selected path, the message is shown and none of the selected folders is added.
+    ''' for a selected path, the message is shown and only the folders before it are added.
     ''' </summary>
     Private Sub bdBrowseFolder(ByVal sender As Object, ByVal e As System.EventArgs) _
         Handles bdFldr.Click, mnuFldr.Click
@@ -188,14 +188,15 @@ Partial Public Class frmTask
                     sStr, False, IIf(bdType.Text = "FTP Delete" Or bdType.Text = "FTP Download", True, False))
                 al.Add(New ListViewItem(New String() {myBrws.SelectedPath(a), IIf(myBrws.SubFolders, "Full", "Folder")}, -1))
             Next
-
-            bdSrc.BeginUpdate()
-            bdSrc.Items.AddRange(al.ToArray(GetType(ListViewItem)))
-            bdSrc.EndUpdate()
         Catch ex As Exception
             oMsc.LogHndlr("ErrTrace.log", ex.Message & Chr(13) & Chr(10) & ex.StackTrace)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
+
+        ' Folders already checked replace the entries SrcCleanup removed for them.
+        bdSrc.BeginUpdate()
+        bdSrc.Items.AddRange(al.ToArray(GetType(ListViewItem)))
+        bdSrc.EndUpdate()
 
         If Not myBrws Is Nothing Then
             myBrws.Close() : myBrws.Dispose() : myBrws = Nothing

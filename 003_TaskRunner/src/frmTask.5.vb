@@ -52,7 +52,7 @@ Partial Public Class frmTask
         If bdType.Text.StartsWith("FTP") And bdAddr.Text = "" Then
             MsgBox("Please enter an FTP Address.", MsgBoxStyle.Exclamation)
             tabMain.SelectedIndex = 1
-            bdAuth.Focus()
+            bdAddr.Focus()
             Return Nothing
         ElseIf (bdType.Text.StartsWith("FTP") Or (bdAuth.Checked And bdType.Text.StartsWith("Web"))) And bdUser.Text = "" Then
             MsgBox("Please enter a Username.", MsgBoxStyle.Exclamation)
@@ -443,6 +443,8 @@ Partial Public Class frmTask
             If seBody.Text.Trim.StartsWith("<html>") Then seBody.Text = ""
         End If
     End Sub
+    ''' <summary>The last HTML preview, kept for the viewer until the editor is disposed.</summary>
+    Private sPrvFile As String
     Private Sub sePrv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles sePrv.Click
         Dim Logger As New clsMisc
         Dim sFileLoc As String
@@ -473,10 +475,9 @@ Partial Public Class frmTask
             MsgBox(Ex.Message, MsgBoxStyle.Exclamation)
         End Try
         Try
-            ' Waits 250 ms so the opened viewer can read the file before it is deleted. A failed
-            ' delete is only logged.
-            Thread.Sleep(250)
-            If File.Exists(sFileLoc) Then File.Delete(sFileLoc)
+            ' The viewer may start slowly, so the file is deleted when the editor is disposed, not
+            ' here.
+            sPrvFile = sFileLoc
         Catch Ex As Exception
             Logger.LogHndlr("ErrTrace.log", Ex.Message & vbCrLf & Ex.StackTrace)
         End Try

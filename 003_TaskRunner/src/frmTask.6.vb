@@ -25,7 +25,7 @@ Partial Public Class frmTask
 
         Try
             If MsgBox("Are you sure you want to delete the selected Item(s)?", _
-            MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm Delete") = MsgBoxResult.No Then Exit Sub
+            MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm Delete") = MsgBoxResult.No Then Exit Try
 
             ' Walk backwards so each RemoveAt only shifts items already checked; a forward loop
             ' would skip the item after each removal.

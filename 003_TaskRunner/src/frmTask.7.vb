@@ -90,7 +90,7 @@ Partial Public Class frmTask
             Dim sNewNm As String = Nothing
             If sRec IsNot Nothing And LCase(sRec) <> "tsk(" & LCase(sCurTsk) & ")" Then
                 If MsgBox("That Task Name already exists. Would you like to overwrite it?", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                    sNewNm = txtName.Text
+                    sNewNm = Trim(txtName.Text)
                 Else
                     tabMain.SelectedIndex = 0
                     txtName.Focus()
@@ -112,9 +112,9 @@ Partial Public Class frmTask
                     txtDaily.Focus()
                     Exit Sub
                 End If
-                ' This rejects text that is not numeric, the literal "0", and any value containing
-                ' a dot.
-                If Not IsNumeric(txtDaily.Text) Or txtDaily.Text = "0" Or InStr(txtDaily.Text, ".") > 0 Then
+                ' This rejects text that is not numeric, zero or less, and any value containing a
+                ' dot.
+                If Not IsNumeric(txtDaily.Text) Or Val(txtDaily.Text) <= 0 Or InStr(txtDaily.Text, ".") > 0 Then
                     MsgBox("Please enter a valid Daily value.", MsgBoxStyle.Exclamation)
                     tabMain.SelectedIndex = 0
                     txtDaily.Focus()
@@ -258,8 +258,8 @@ Partial Public Class frmTask
                 ' An empty or missing LastRun is shown as "Never".
                 If sLast = "" Then sLast = "Never"
                 sStatus = myDataOp.RunSQL("SELECT Status FROM tblTS WHERE LOWER(ItmNm)='" & LCase(sCurTsk) & "'", True)
-                ' A stored status is kept only while mySch reports it as running.
-                If mySch.IsRunning(sStatus) = False Then sStatus = ""
+                ' A stored status is kept only while mySch, when open, reports it as running.
+                If mySch Is Nothing OrElse mySch.IsRunning(sStatus) = False Then sStatus = ""
             Else
                 sLast = "Never"
                 sStatus = ""
@@ -268,7 +268,7 @@ Partial Public Class frmTask
             If sNewNm IsNot Nothing Then myDataOp.RunSQL("DELETE FROM tblTS WHERE LOWER(ItmNm)='" & LCase(sNewNm) & "'", True)
             ' Every value is escaped by doubling its apostrophes, so names and summaries
             ' containing quotes insert correctly.
-            myDataOp.RunSQL("INSERT INTO tblTS (ItmNm,ItmAct,SchTyp,NextRun,LastRun,Status) VALUES('" & Replace(txtName.Text, "'", "''") & "','" & Replace(sAct, "'", "''") & "','" & Replace(sFull, "'", "''") & "','" & Replace(sNexRun, "'", "''") & "','" & Replace(sLast, "'", "''") & "','" & Replace(sStatus, "'", "''") & "')", True)
+            myDataOp.RunSQL("INSERT INTO tblTS (ItmNm,ItmAct,SchTyp,NextRun,LastRun,Status) VALUES('" & Replace(Trim(txtName.Text), "'", "''") & "','" & Replace(sAct, "'", "''") & "','" & Replace(sFull, "'", "''") & "','" & Replace(sNexRun, "'", "''") & "','" & Replace(sLast, "'", "''") & "','" & Replace(sStatus, "'", "''") & "')", True)
             ' mySch can be Nothing, in which case no list refresh happens.
             If mySch IsNot Nothing Then mySch.ItemRefresh(Nothing)
             Me.Close()

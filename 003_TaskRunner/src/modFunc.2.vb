@@ -150,7 +150,12 @@ nxtRow:
         ''' TskNm.
         ''' </summary>
         Public Function GetTasks(GetTaskType As GetTaskTypes, sCriteria As String)
-            Dim dr As DataRow() = dtTasks.Select(sCriteria, "TskNm ASC")
+            Dim dr As DataRow()
+            ' The task threads, the scheduler, the handler and the windows share dtTasks, so each
+            ' read and change of it takes this lock.
+            SyncLock dtTasks
+                dr = dtTasks.Select(sCriteria, "TskNm ASC")
+            End SyncLock
             If dr.Length = 0 Then
                 Return Nothing
             ElseIf GetTaskType = GetTaskTypes.GetFirstName Then
@@ -166,7 +171,9 @@ nxtRow:
         Public Function TaskExists(sTask As String) As Boolean
             Dim dr As DataRow()
             ' Quotes are doubled so the name forms a valid DataTable filter literal.
-            dr = dtTasks.Select("TskNm='" & Replace(sTask, "'", "''") & "'")
+            SyncLock dtTasks
+                dr = dtTasks.Select("TskNm='" & Replace(sTask, "'", "''") & "'")
+            End SyncLock
             If dr.Length = 0 Then
                 Return False
             Else
@@ -177,7 +184,9 @@ nxtRow:
         Public Sub AddTask(sTask As String, sTskAct As String, sRunType As String, bWait As Boolean)
             Dim dr As DataRow
             ' The values are positional and must follow the dtTasks column order.
-            dr = dtTasks.Rows.Add(sTask, sTskAct, "", "Queued", -1, "", "", sRunType, Nothing, False, bWait)
+            SyncLock dtTasks
+                dr = dtTasks.Rows.Add(sTask, sTskAct, "", "Queued", -1, "", "", sRunType, Nothing, False, bWait)
+            End SyncLock
         End Sub
 
         Public Enum GetTaskTypes

@@ -77,8 +77,9 @@ Partial Module modFunc
                             'restore the previous column widths
                             For Each Obj In wCtl.Columns
                                 ' The width key includes the column header text, so renaming a
-                                ' header leaves its saved width under the old key.
-                                Obj.Width = oboc(wCtl.Name & "." & Obj.Text & ".Width")
+                                ' header leaves its saved width under the old key. A column with
+                                ' no saved width keeps its own.
+                                If oboc(wCtl.Name & "." & Obj.Text & ".Width") IsNot Nothing Then Obj.Width = oboc(wCtl.Name & "." & Obj.Text & ".Width")
                             Next
                             'restore the previous sort order
                             If oboc(wCtl.Name & ".ListViewItemSorter") IsNot Nothing Then wCtl.ListViewItemSorter = oboc(wCtl.Name & ".ListViewItemSorter")

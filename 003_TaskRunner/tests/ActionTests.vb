@@ -8,7 +8,7 @@ Public Class ActionTests
     <Fact>
     Public Sub RunExecutableWithArgumentsAndATimeLimitOrAMissingProgram()
         Dim sOut As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        RunOnDemand(NewTask("Shell", "Run Executable/Open File", "roMeth.Text", "Run Executable", "roFile.Text", "/bin/sh", "roArg.Text", "-c ""echo $0 > " & sOut & """ hello", "cboPri.Text", "Low"))
+        RunOnDemand(NewTask("Ann's Shell", "Run Executable/Open File", "roMeth.Text", "Run Executable", "roFile.Text", "/bin/sh", "roArg.Text", "-c ""echo $0 > " & sOut & """ hello", "cboPri.Text", "Low"))
         Assert.Equal("hello", File.ReadAllText(sOut).Trim())
 
         RunOnDemand(NewTask("Missing", "Run Executable/Open File", "roMeth.Text", "Run Executable", "roFile.Text", "/no/such/program"))
@@ -69,16 +69,22 @@ Public Class ActionTests
         File.WriteAllText(sViewer, "#!/bin/sh" & vbLf & "sleep 1; echo ""$1"" > " & sDir & "/opened" & vbLf)
         Process.Start("chmod", "+x " & sViewer).WaitForExit()
         File.WriteAllText(sDoc, "x")
-        Using ext = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".tst"), cmd = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("tstfile\shell\open\command")
+        Using ext = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".tst"), web = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".html"), cmd = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("tstfile\shell\open\command")
             ext.SetValue("", "tstfile")
+            web.SetValue("", "tstfile")
             cmd.SetValue("", """" & sViewer & """ ""%1""")
         End Using
         Try
             RunOnDemand(NewTask("OpenDoc", "Run Executable/Open File", "roMeth.Text", "Open File", "roFile.Text", sDoc))
             Assert.Equal("", TaskRow("OpenDoc")("Status"))
             Assert.Equal(sDoc, File.ReadAllText(Path.Combine(sDir, "opened")).Trim())
+
+            ' A page kept open for 3 seconds whose viewer ends after 1: nothing is left to kill.
+            RunOnDemand(NewTask("OpenPage", "Run Executable/Open File", "roWeb.Checked", True, "roTim.Text", "3", "roFile.Text", sDoc))
+            Assert.Equal("", TaskRow("OpenPage")("Status"))
         Finally
             Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(".tst")
+            Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(".html")
             Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("tstfile")
         End Try
     End Sub

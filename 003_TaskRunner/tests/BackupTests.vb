@@ -148,11 +148,21 @@ Public Class BackupTests : Implements IDisposable
         Dim sRoot As String = StartFtp()
         Directory.CreateDirectory(Path.Combine(sRoot, "pub"))
         File.WriteAllText(Path.Combine(sRoot, "top.txt"), "t")
+        ' A folder the server refuses to enter: it points outside the served root.
+        Process.Start("ln", "-s " & sDir & " " & Path.Combine(sRoot, "out")).WaitForExit()
         myTask = New frmTask
         myTask.bdAddr.Text = "ftp://127.0.0.1" : myTask.bdUser.Text = "u" : myTask.bdPass.Text = "p" : myTask.bdPasv.Checked = True
         Dim brws As New frmBrws With {.BrowseType = "FTP File"}
         brws.Show()
-        Assert.Equal({"pub", "top.txt"}, brws.lvwBrws.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray())
+        Assert.Equal({"out", "pub", "top.txt"}, brws.lvwBrws.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray())
+
+        brws.lvwBrws.FocusedItem = brws.lvwBrws.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "out")
+        Using boxes As New BoxAnswerer(DialogResult.OK)
+            GetType(frmBrws).GetMethod("lvwBrws_DoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(brws, {brws.lvwBrws, EventArgs.Empty})
+            WaitFor(Function() boxes.Seen.Count = 1)
+        End Using
+        Assert.Equal("Current Folder: /", brws.lblAddr.Text)
+        Assert.Equal(3, brws.lvwBrws.Items.Count)
         brws.Close()
         myTask.Dispose()
         myTask = Nothing

@@ -47,6 +47,10 @@ Public Class SchedulerTests
         ' Hourly between 00:00 and 00:30 only: midnight.
         Assert.Equal(Fmt(today.AddDays(1)), ts.GetRunTime(Sched("Daily", "cboDType.Text", "Hour(s)", "txtDaily.Text", "1", "chkDHour.Checked", True,
                                                                 "dtpDHFrm.Value", today, "dtpDHTo.Value", today.AddMinutes(30))))
+        ' Hourly between 23:59 and 23:59 only: the window's start, today's while it is ahead.
+        Dim late As Date = today.AddMinutes(1439)
+        Assert.Equal(Fmt(If(Now < late, late, late.AddDays(1))), ts.GetRunTime(Sched("Daily", "cboDType.Text", "Hour(s)", "txtDaily.Text", "1", "chkDHour.Checked", True,
+                                                                                "dtpDHFrm.Value", late, "dtpDHTo.Value", late)))
         ' Weekly on Wednesdays at 12:30.
         Assert.Equal(Fmt(NextFit(at, Function(d) d.DayOfWeek = DayOfWeek.Wednesday)),
                      ts.GetRunTime(Sched("Weekly", "cboWkly.Text", "1", "dtpTime.Value", at, "chkW3.Checked", True)))

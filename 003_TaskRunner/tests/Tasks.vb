@@ -18,11 +18,11 @@ Public Module Tasks
     Public Sub RunOnDemand(ByVal ParamArray hts() As Hashtable)
         Dim db As New clsDB, ts As New clsTS
         For Each ht As Hashtable In hts
-            Dim sName As String = ht("txtName.Text")
+            Dim sName As String = ht("txtName.Text"), sQuoted As String = Replace(sName, "'", "''")
             db.ReSer(ht, "Tsk(" & sName & ")", "Objs")
-            db.RunSQL("DELETE FROM tblTS WHERE ItmNm='" & sName & "'", True)
-            db.RunSQL("INSERT INTO tblTS (ItmNm,ItmAct,SchTyp,NextRun,LastRun,Status) VALUES('" & sName & "','" & ht("cboAct.Text") & "','Run On Demand','On Demand','','')", True)
-            db.RunSQL("UPDATE tblTS SET NextRun='" & ts.GetRunTime(ht, #5/10/1976#) & "', Status='Queued.' WHERE LOWER(ItmNm)='" & LCase(sName) & "'", True)
+            db.RunSQL("DELETE FROM tblTS WHERE ItmNm='" & sQuoted & "'", True)
+            db.RunSQL("INSERT INTO tblTS (ItmNm,ItmAct,SchTyp,NextRun,LastRun,Status) VALUES('" & sQuoted & "','" & ht("cboAct.Text") & "','Run On Demand','On Demand','','')", True)
+            db.RunSQL("UPDATE tblTS SET NextRun='" & ts.GetRunTime(ht, #5/10/1976#) & "', Status='Queued.' WHERE LOWER(ItmNm)='" & LCase(sQuoted) & "'", True)
             ts.AddTask(sName, ht("cboAct.Text"), "manually.", ht("chkWait.Checked"))
         Next
         If thrSch Is Nothing Then thrSch = New BGWThread(AddressOf ts.TaskSch) : thrSch.Start()
@@ -42,7 +42,7 @@ Public Module Tasks
 
     Public Function TaskRow(ByVal sName As String) As DataRow
         Dim db As New clsDB
-        Return CType(db.RunSQL("SELECT * FROM tblTS WHERE ItmNm='" & sName & "'", False), DataTable).Rows(0)
+        Return CType(db.RunSQL("SELECT * FROM tblTS WHERE ItmNm='" & Replace(sName, "'", "''") & "'", False), DataTable).Rows(0)
     End Function
 
     Public Function LogText(ByVal sLog As String) As String

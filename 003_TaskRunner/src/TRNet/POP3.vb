@@ -45,6 +45,8 @@ Public Class POP3
         End If
 
         s = Nothing
+        ' A refused greeting closes the connection here, since Disconnect closes only a connected one.
+        tcp.Close()
 
     End Function
 

@@ -57,11 +57,11 @@ Partial Module modFunc
 
                             'used for set-time between values
                         ElseIf ht("chkDHour.Checked") Then
-                            ' The stepping starts one interval before today's window start, so runs
-                            ' fall on From plus whole intervals and From itself is the first
-                            ' candidate.
+                            ' For minutes and hours the stepping starts one interval before today's
+                            ' window start, so runs fall on From plus whole intervals and From
+                            ' itself is the first candidate.
                             datNext = New DateTime(Now.Year, Now.Month, Now.Day, DateTime.Parse(ht("dtpDHFrm.Value")).Hour, DateTime.Parse(ht("dtpDHFrm.Value")).Minute, 0)
-                            datNext = datNext.AddMinutes(-Val(ht("txtDaily.Text")) * IIf(ht("cboDType.Text") = "Hour(s)", 60, IIf(ht("cboDType.Text") = "Day(s)", 1440, 1)))
+                            datNext = datNext.AddMinutes(-Val(ht("txtDaily.Text")) * IIf(ht("cboDType.Text") = "Hour(s)", 60, IIf(ht("cboDType.Text") = "Minute(s)", 1, 0)))
                         End If
                         Do
 

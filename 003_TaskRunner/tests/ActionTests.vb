@@ -40,6 +40,22 @@ Public Class ActionTests
     End Sub
 
     <Fact>
+    Public Sub HtmlPreviewIsKeptForItsViewerUntilTheEditorCloses()
+        myTask = New frmTask
+        myTask.Show()
+        myTask.txtName.Text = "Note"
+        myTask.seFmt.Text = "HTML"
+        Dim sFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TaskRunner", "TRTemp", "Note-EmlBody.html")
+        Using boxes As New BoxAnswerer(System.Windows.Forms.DialogResult.OK)
+            GetType(frmTask).GetMethod("sePrv_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(myTask, {myTask.sePrv, EventArgs.Empty})
+        End Using
+        Assert.True(File.Exists(sFile))
+        myTask.Dispose()
+        myTask = Nothing
+        Assert.False(File.Exists(sFile))
+    End Sub
+
+    <Fact>
     Public Sub ReminderSendsItsEmail()
         Using peer As New SmtpPeer
             SaveMailOptions(peer.Port)

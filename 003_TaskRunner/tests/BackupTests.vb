@@ -87,6 +87,27 @@ Public Class BackupTests : Implements IDisposable
     End Sub
 
     <Fact>
+    Public Sub FoldersAddedTogetherReplaceTheFilesTheyCoverWhenALaterOneIsRefused()
+        myTask = New frmTask
+        myTask.Show()
+        myTask.bdType.Text = "Local Backup"
+        myTask.bdSrc.Items.Add(New ListViewItem({sSrc & "/a.txt", "File"}))
+        myTask.bdSrc.Items.Add(New ListViewItem({sDest, "Full"}))
+        ' The folder of a.txt, then one that is already in the list.
+        Using boxes As New BoxAnswerer(DialogResult.OK, Sub(f)
+                                                            Dim brws As frmBrws = f
+                                                            brws.SelectedPath = {sSrc, sDest}
+                                                            brws.DialogResult = DialogResult.OK
+                                                        End Sub)
+            myTask.mnuFldr.PerformClick()
+        End Using
+        Dim items As String() = myTask.bdSrc.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & " " & i.SubItems(1).Text).ToArray()
+        myTask.Dispose()
+        myTask = Nothing
+        Assert.Equal({sDest & " Full", sSrc & " Folder"}, items)
+    End Sub
+
+    <Fact>
     Public Sub FtpBackupAndDownloadOrAWrongPassword()
         Dim sRoot As String = StartFtp()
         Dim cryp As New clsCryp

@@ -449,11 +449,13 @@ Partial Public Class frmTask
         Dim Logger As New clsMisc
         Dim sFileLoc As String
         Dim W As StreamWriter
-        Dim procFolder As Diagnostics.ProcessStartInfo
         Try
             ' The preview file is named after the task, e.g. task "Nightly" gives
             ' "...\TaskRunner\TRTemp\Nightly-EmlBody.html" under AppData.
             sFileLoc = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).TrimEnd("\"c) & "\TaskRunner\TRTemp\" & txtName.Text & "-EmlBody.html"
+            ' The viewer may start slowly, so the file is deleted when the editor is disposed, not
+            ' here.
+            sPrvFile = sFileLoc
             ' The folder is created on first use. Otherwise any earlier preview of the same task
             ' is removed first.
             If Not Directory.Exists(Path.GetDirectoryName(sFileLoc)) Then
@@ -474,15 +476,7 @@ Partial Public Class frmTask
             Logger.LogHndlr("ErrTrace.log", Ex.Message & vbCrLf & Ex.StackTrace)
             MsgBox(Ex.Message, MsgBoxStyle.Exclamation)
         End Try
-        Try
-            ' The viewer may start slowly, so the file is deleted when the editor is disposed, not
-            ' here.
-            sPrvFile = sFileLoc
-        Catch Ex As Exception
-            Logger.LogHndlr("ErrTrace.log", Ex.Message & vbCrLf & Ex.StackTrace)
-        End Try
         W = Nothing
-        procFolder = Nothing
         Logger.Dispose()
     End Sub
     Private Sub seAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles seAdd.Click

@@ -1,9 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
-using System.Runtime.CompilerServices;
 using Microsoft.VisualBasic;
-using Microsoft.VisualBasic.CompilerServices;
 using Microsoft.VisualBasic.FileIO;
 namespace TRInstall
 {
@@ -27,7 +25,7 @@ namespace TRInstall
 			{
 				// With no arguments, sArg[0] throws IndexOutOfRangeException, and the outer catch
 				// then fails again when it reads sArg[0] for its message.
-				if (Operators.CompareString(sArg[0], "/trrunchk", false) == 0)
+				if (sArg[0] == "/trrunchk")
 				{
 					try
 					{
@@ -39,53 +37,33 @@ namespace TRInstall
 						}
 						return;
 					}
-					catch (Exception exc)
+					catch (Exception)
 					{
-						ProjectData.SetProjectError(exc);
-						Exception ex4 = exc;
 						Interaction.MsgBox("Please make sure that no other instances of TaskRunner are running before continuing with this installation.", MsgBoxStyle.Information, null);
-						ProjectData.ClearProjectError();
 						return;
 					}
 				}
-				string s1 = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData);
-				string bcs1 = s1.TrimEnd("\\".ToCharArray());
-				string s2 = bcs1;
-				string s3 = s2 + "\\TaskRunner";
-				string sOldDir = s3;
-				string s4 = Environment.GetFolderPath(Environment.SpecialFolder.Desktop);
-				string bcs2 = s4.TrimEnd("\\".ToCharArray());
-				string s5 = bcs2;
-				string sDsktpFldr = s5;
-				string s6 = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData);
-				string bcs3 = s6.TrimEnd("\\".ToCharArray());
-				string s7 = bcs3;
-				string s8 = s7 + "\\Microsoft\\Internet Explorer\\Quick Launch";
-				string sQLFldr = s8;
-				if (Operators.CompareString(sArg[0], "/install", false) == 0)
+				string sOldDir = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).TrimEnd('\\') + "\\TaskRunner";
+				string sDsktpFldr = Environment.GetFolderPath(Environment.SpecialFolder.Desktop).TrimEnd('\\');
+				string sQLFldr = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).TrimEnd('\\') + "\\Microsoft\\Internet Explorer\\Quick Launch";
+				if (sArg[0] == "/install")
 				{
 					// sArg[5] holds "installDir;menuDir". With no ';' in it, sParts[1] throws and
 					// the outer catch reports the error. A trailing backslash is trimmed from each
 					// part before "\\name" is appended.
 					sParts = Strings.Split(sArg[5], ";", -1, CompareMethod.Binary);
-					string s9 = sParts[0].ToString();
-					string bcs4 = s9.TrimEnd("\\".ToCharArray());
-					string s10 = bcs4;
-					sUnDir = s10;
-					string s11 = sParts[1].ToString();
-					string bcs5 = s11.TrimEnd("\\".ToCharArray());
-					string s12 = bcs5;
-					sMenuDir = s12;
+					sUnDir = sParts[0].TrimEnd('\\');
+					sMenuDir = sParts[1].TrimEnd('\\');
 					// Migration runs only when an old .vdb exists and no .vdb3 exists yet, so
 					// running install again never overwrites migrated data. The process is awaited
 					// so the old .vdb is not deleted by the cleanup below while it is still being
 					// read, and a failed migration stops the install with the old .vdb kept.
-					if (File.Exists(sUnDir + "\\TRunner.vdb") & !File.Exists(sUnDir + "\\TRunner.vdb3"))
+					if (File.Exists(sUnDir + "\\TRunner.vdb") && !File.Exists(sUnDir + "\\TRunner.vdb3"))
 					{
 						string sMigration = sUnDir + "\\DMW\\DataMigrationWizard.exe";
 						p = Process.Start(sMigration, "/silent /source \"" + sUnDir + "\\TRunner.vdb\" /destination \"" + sUnDir + "\\TRunner.vdb3\"");
 						p.WaitForExit();
-						bool bMigrated = p.ExitCode == 0 & File.Exists(sUnDir + "\\TRunner.vdb3");
+						bool bMigrated = p.ExitCode == 0 && File.Exists(sUnDir + "\\TRunner.vdb3");
 						p.Dispose();
 						if (!bMigrated)
 						{
@@ -104,14 +82,11 @@ namespace TRInstall
 								// exe. The extension checks are case-sensitive, but the file names
 								// are lowercased before they are compared. TRunner.vdb3 survives
 								// because its extension is ".vdb3".
-								if (Operators.CompareString(Path.GetExtension(sFile), ".vdb", false) == 0 | Operators.CompareString(Path.GetExtension(sFile), ".vdc", false) == 0 | Operators.CompareString(Path.GetExtension(sFile), ".dat", false) == 0 | Operators.CompareString(Strings.LCase(Path.GetFileName(sFile)), "trunner.cfg", false) == 0 | Operators.CompareString(Strings.LCase(Path.GetFileName(sFile)), "trunner.data", false) == 0 | Operators.CompareString(Strings.LCase(Path.GetFileName(sFile)), "trunner.backup", false) == 0 | Operators.CompareString(Strings.LCase(Path.GetFileName(sFile)), "trunner.log", false) == 0 | Operators.CompareString(Strings.LCase(Path.GetFileName(sFile)), "vistadb20.dll", false) == 0 | Operators.CompareString(Strings.LCase(Path.GetFileName(sFile)), "trinstall.exe", false) == 0)
+								if (Path.GetExtension(sFile) == ".vdb" || Path.GetExtension(sFile) == ".vdc" || Path.GetExtension(sFile) == ".dat" || Strings.LCase(Path.GetFileName(sFile)) == "trunner.cfg" || Strings.LCase(Path.GetFileName(sFile)) == "trunner.data" || Strings.LCase(Path.GetFileName(sFile)) == "trunner.backup" || Strings.LCase(Path.GetFileName(sFile)) == "trunner.log" || Strings.LCase(Path.GetFileName(sFile)) == "vistadb20.dll" || Strings.LCase(Path.GetFileName(sFile)) == "trinstall.exe")
 									File.Delete(sFile);
 							}
-							catch (Exception exc2)
+							catch (Exception)
 							{
-								ProjectData.SetProjectError(exc2);
-								Exception ex5 = exc2;
-								ProjectData.ClearProjectError();
 							}
 						}
 					}
@@ -119,7 +94,7 @@ namespace TRInstall
 					// above).
 					if (Directory.Exists(sUnDir + "\\DMW"))
 					{
-						My.MyProject.Computer.FileSystem.DeleteDirectory(sUnDir + "\\DMW", DeleteDirectoryOption.DeleteAllContents);
+						Microsoft.VisualBasic.FileIO.FileSystem.DeleteDirectory(sUnDir + "\\DMW", DeleteDirectoryOption.DeleteAllContents);
 					}
 					try
 					{
@@ -135,72 +110,59 @@ namespace TRInstall
 						}
 						// sArg[1] to sArg[4] are "/1" to turn on desktop, quick launch, program
 						// menu and launch-after-install, in that order.
-						if (Operators.CompareString(sArg[1], "/1", false) == 0 && Directory.Exists(sDsktpFldr))
+						if (sArg[1] == "/1" && Directory.Exists(sDsktpFldr))
 						{
 							if (File.Exists(sDsktpFldr + "\\TaskRunner.lnk"))
 							{
 								File.Delete(sDsktpFldr + "\\TaskRunner.lnk");
 							}
 							w = new ShellLink.ShellShortcut(sDsktpFldr + "\\TaskRunner.lnk");
-							ShellLink.ShellShortcut desktopLink = w;
-							desktopLink.Path = sUnDir + "\\TRunner.exe";
-							desktopLink.WorkingDirectory = sUnDir;
-							desktopLink.Description = "TaskRunner";
-							desktopLink.IconPath = sUnDir + "\\runner.ico";
-							desktopLink.WindowStyle = ProcessWindowStyle.Normal;
-							desktopLink.Save();
-							desktopLink = null;
+							w.Path = sUnDir + "\\TRunner.exe";
+							w.WorkingDirectory = sUnDir;
+							w.Description = "TaskRunner";
+							w.IconPath = sUnDir + "\\runner.ico";
+							w.WindowStyle = ProcessWindowStyle.Normal;
+							w.Save();
 							w.Dispose();
 						}
 					}
-					catch (Exception exc3)
+					catch (Exception ex)
 					{
-						ProjectData.SetProjectError(exc3);
-						Exception ex6 = exc3;
 						// This try also covers the Run-key registration, so a registry failure is
 						// logged as a desktop shortcut failure.
-						sLogFile += "Could not create Desktop shortcuts.\nDetails:" + ex6.Message + "\n\n";
-						ProjectData.ClearProjectError();
+						sLogFile += "Could not create Desktop shortcuts.\nDetails:" + ex.Message + "\n\n";
 					}
 					try
 					{
-						if (Operators.CompareString(sArg[2], "/1", false) == 0 && Directory.Exists(sQLFldr))
+						if (sArg[2] == "/1" && Directory.Exists(sQLFldr))
 						{
 							if (File.Exists(sQLFldr + "\\TaskRunner.lnk"))
 							{
 								File.Delete(sQLFldr + "\\TaskRunner.lnk");
 							}
 							w = new ShellLink.ShellShortcut(sQLFldr + "\\TaskRunner.lnk");
-							ShellLink.ShellShortcut quickLaunchLink = w;
-							quickLaunchLink.Path = sUnDir + "\\TRunner.exe";
-							quickLaunchLink.WorkingDirectory = sUnDir;
-							quickLaunchLink.Description = "TaskRunner";
-							quickLaunchLink.IconPath = sUnDir + "\\runner.ico";
-							quickLaunchLink.WindowStyle = ProcessWindowStyle.Normal;
-							quickLaunchLink.Save();
-							quickLaunchLink = null;
+							w.Path = sUnDir + "\\TRunner.exe";
+							w.WorkingDirectory = sUnDir;
+							w.Description = "TaskRunner";
+							w.IconPath = sUnDir + "\\runner.ico";
+							w.WindowStyle = ProcessWindowStyle.Normal;
+							w.Save();
 							w.Dispose();
 						}
 					}
-					catch (Exception exc4)
+					catch (Exception ex)
 					{
-						ProjectData.SetProjectError(exc4);
-						Exception ex7 = exc4;
-						sLogFile += "Could not create Quick Launch shortcuts.\nDetails:" + ex7.Message + "\n\n";
-						ProjectData.ClearProjectError();
+						sLogFile += "Could not create Quick Launch shortcuts.\nDetails:" + ex.Message + "\n\n";
 					}
 					try
 					{
-						if (Operators.CompareString(sArg[3], "/1", false) == 0)
+						if (sArg[3] == "/1")
 						{
 							// An empty menu folder part falls back to the user's Programs menu. In
 							// both cases a "TaskRunner" subfolder is used.
-							if (Operators.CompareString(sMenuDir, "", false) == 0)
+							if (sMenuDir == "")
 							{
-								string s13 = Environment.GetFolderPath(Environment.SpecialFolder.Programs);
-								string bcs7 = s13.TrimEnd("\\".ToCharArray());
-								string s14 = bcs7;
-								sMenuDir = s14 + "\\TaskRunner";
+								sMenuDir = Environment.GetFolderPath(Environment.SpecialFolder.Programs).TrimEnd('\\') + "\\TaskRunner";
 							}
 							else
 							{
@@ -215,82 +177,64 @@ namespace TRInstall
 								File.Delete(sMenuDir + "\\TaskRunner.lnk");
 							}
 							w = new ShellLink.ShellShortcut(sMenuDir + "\\TaskRunner.lnk");
-							ShellLink.ShellShortcut menuLink = w;
-							menuLink.Path = sUnDir + "\\TRunner.exe";
-							menuLink.WorkingDirectory = sUnDir;
-							menuLink.Description = "TaskRunner";
-							menuLink.IconPath = sUnDir + "\\runner.ico";
-							menuLink.WindowStyle = ProcessWindowStyle.Normal;
-							menuLink.Save();
-							menuLink = null;
+							w.Path = sUnDir + "\\TRunner.exe";
+							w.WorkingDirectory = sUnDir;
+							w.Description = "TaskRunner";
+							w.IconPath = sUnDir + "\\runner.ico";
+							w.WindowStyle = ProcessWindowStyle.Normal;
+							w.Save();
 							// The same w is disposed and then given a new shortcut, so each of the
 							// three links owns its own instance.
 							w.Dispose();
 							w = new ShellLink.ShellShortcut(sMenuDir + "\\Online Help.lnk");
-							ShellLink.ShellShortcut onlineHelpLink = w;
 							// The help link points at a URL rather than a file, so
 							// WorkingDirectory does not matter to it.
-							onlineHelpLink.Path = "http://www.taskrunner-help.example/taskrunner-help.html";
-							onlineHelpLink.WorkingDirectory = sUnDir;
-							onlineHelpLink.Description = "Online Help";
-							onlineHelpLink.WindowStyle = ProcessWindowStyle.Normal;
-							onlineHelpLink.Save();
-							onlineHelpLink = null;
+							w.Path = "http://www.taskrunner-help.example/taskrunner-help.html";
+							w.WorkingDirectory = sUnDir;
+							w.Description = "Online Help";
+							w.WindowStyle = ProcessWindowStyle.Normal;
+							w.Save();
 							w.Dispose();
 							w = new ShellLink.ShellShortcut(sMenuDir + "\\Offline Help.lnk");
-							ShellLink.ShellShortcut offlineHelpLink = w;
-							offlineHelpLink.Path = sUnDir + "\\trhelp.html";
-							offlineHelpLink.WorkingDirectory = sUnDir;
-							offlineHelpLink.Description = "Offline Help";
-							offlineHelpLink.WindowStyle = ProcessWindowStyle.Normal;
-							offlineHelpLink.Save();
-							offlineHelpLink = null;
+							w.Path = sUnDir + "\\trhelp.html";
+							w.WorkingDirectory = sUnDir;
+							w.Description = "Offline Help";
+							w.WindowStyle = ProcessWindowStyle.Normal;
+							w.Save();
 							w.Dispose();
 						}
 					}
-					catch (Exception exc5)
+					catch (Exception ex)
 					{
-						ProjectData.SetProjectError(exc5);
-						Exception ex8 = exc5;
-						sLogFile += "Could not create Program Menu shortcuts.\nDetails:" + ex8.Message + "\n\n";
-						ProjectData.ClearProjectError();
+						sLogFile += "Could not create Program Menu shortcuts.\nDetails:" + ex.Message + "\n\n";
 					}
 					try
 					{
-						if (Operators.CompareString(sArg[4], "/1", false) == 0)
+						if (sArg[4] == "/1")
 						{
 							Process.Start(sUnDir + "\\TRunner.exe");
 						}
 					}
-					catch (Exception exc6)
+					catch (Exception ex)
 					{
-						ProjectData.SetProjectError(exc6);
-						Exception ex9 = exc6;
-						sLogFile += "Could not start TaskRunner.\nDetails:" + ex9.Message + "\n\n";
-						ProjectData.ClearProjectError();
+						sLogFile += "Could not start TaskRunner.\nDetails:" + ex.Message + "\n\n";
 					}
 					// Collected failures are rethrown as one exception, and the outer catch shows
 					// them in a single message box.
-					if (Operators.CompareString(sLogFile, "", false) != 0)
+					if (sLogFile != "")
 					{
 						throw new Exception(sLogFile);
 					}
 				}
-				else if (Operators.CompareString(sArg[0], "/uninstall", false) == 0)
+				else if (sArg[0] == "/uninstall")
 				{
 					try
 					{
 						// The argument uses the same "installDir;menuDir" format as install, but
 						// here it comes from sArg[1].
 						sParts = Strings.Split(sArg[1], ";", -1, CompareMethod.Binary);
-						string s15 = sParts[0].ToString();
-						string bcs11 = s15.TrimEnd("\\".ToCharArray());
-						string s16 = bcs11;
-						sUnDir = s16;
-						string s17 = sParts[1].ToString();
-						string bcs12 = s17.TrimEnd("\\".ToCharArray());
-						string s18 = bcs12;
-						sMenuDir = s18;
+						sUnDir = sParts[0].TrimEnd('\\');
+						sMenuDir = sParts[1].TrimEnd('\\');
 						if (Process.GetProcessesByName("TRunner").Length != 0)
 						{
 							Interaction.MsgBox("An instance of TaskRunner is currently running.\n\nPLEASE CLOSE TaskRunner BEFORE continuing. Once you have exited the program, click OK.", MsgBoxStyle.Critical, "TaskRunner");
@@ -302,12 +246,9 @@ namespace TRInstall
 						}
 						// The menu folder must be worked out exactly as install does it, or the
 						// shortcuts would be left behind.
-						if (Operators.CompareString(sMenuDir, "", false) == 0)
+						if (sMenuDir == "")
 						{
-							string s19 = Environment.GetFolderPath(Environment.SpecialFolder.Programs);
-							string bcs13 = s19.TrimEnd("\\".ToCharArray());
-							string s20 = bcs13;
-							sMenuDir = s20 + "\\TaskRunner";
+							sMenuDir = Environment.GetFolderPath(Environment.SpecialFolder.Programs).TrimEnd('\\') + "\\TaskRunner";
 						}
 						else
 						{
@@ -325,16 +266,14 @@ namespace TRInstall
 								{
 									File.Delete(sFile);
 								}
-								catch (Exception exc11)
+								catch (Exception)
 								{
-									ProjectData.SetProjectError(exc11);
 									sLogFile += "Could not delete " + sFile + ".\r\n";
-									ProjectData.ClearProjectError();
 								}
 							}
 							// The folder is removed only when empty, so a subfolder that someone
 							// added keeps it in place.
-							if (Directory.GetFiles(sMenuDir).Length == 0 & Directory.GetDirectories(sMenuDir).Length == 0)
+							if (Directory.GetFiles(sMenuDir).Length == 0 && Directory.GetDirectories(sMenuDir).Length == 0)
 							{
 								Directory.Delete(sMenuDir);
 							}
@@ -359,18 +298,15 @@ namespace TRInstall
 								{
 									File.Delete(sFile);
 								}
-								catch (Exception exc7)
+								catch (Exception)
 								{
-									ProjectData.SetProjectError(exc7);
-									Exception ex10 = exc7;
 									sLogFile += "Could not delete " + sFile + ".\r\n";
-									ProjectData.ClearProjectError();
 								}
 							}
 							// ClearFldrs handles the subfolders. The files at the top level were
 							// already deleted above.
 							sLogFile += ClearFldrs(sOldDir);
-							if (Directory.GetFiles(sOldDir).Length == 0 & Directory.GetDirectories(sOldDir).Length == 0)
+							if (Directory.GetFiles(sOldDir).Length == 0 && Directory.GetDirectories(sOldDir).Length == 0)
 							{
 								Directory.Delete(sOldDir);
 							}
@@ -385,44 +321,35 @@ namespace TRInstall
 								{
 									File.Delete(sFile);
 								}
-								catch (Exception exc8)
+								catch (Exception)
 								{
-									ProjectData.SetProjectError(exc8);
-									Exception ex11 = exc8;
 									sLogFile += "Could not delete " + sFile + ".\r\n";
-									ProjectData.ClearProjectError();
 								}
 							}
 							sLogFile += ClearFldrs(sUnDir);
-							if (Directory.GetFiles(sUnDir).Length == 0 & Directory.GetDirectories(sUnDir).Length == 0)
+							if (Directory.GetFiles(sUnDir).Length == 0 && Directory.GetDirectories(sUnDir).Length == 0)
 							{
 								Directory.Delete(sUnDir);
 							}
 						}
 						// Any failed deletion turns into a thrown exception, which the catch below
 						// shows as an information message.
-						if (Operators.CompareString(sLogFile, "", false) != 0)
+						if (sLogFile != "")
 						{
 							throw new Exception(sLogFile);
 						}
 					}
-					catch (Exception exc9)
+					catch (Exception ex)
 					{
-						ProjectData.SetProjectError(exc9);
-						Exception ex12 = exc9;
-						Interaction.MsgBox("Some files may not have been removed during uninstallation. Details: \r\n\r\n" + ex12.Message, MsgBoxStyle.Information, null);
-						ProjectData.ClearProjectError();
+						Interaction.MsgBox("Some files may not have been removed during uninstallation. Details: \r\n\r\n" + ex.Message, MsgBoxStyle.Information, null);
 					}
 				}
 			}
-			catch (Exception exc10)
+			catch (Exception ex)
 			{
-				ProjectData.SetProjectError(exc10);
-				Exception ex13 = exc10;
 				// Mid(sArg[0], 2) drops the leading '/'. For example, "/install" reads as
 				// "install".
-				Interaction.MsgBox("The following error(s) occured during " + Strings.Mid(sArg[0], 2) + ":\n\n" + ex13.Message, MsgBoxStyle.Exclamation, null);
-				ProjectData.ClearProjectError();
+				Interaction.MsgBox("The following error(s) occured during " + Strings.Mid(sArg[0], 2) + ":\n\n" + ex.Message, MsgBoxStyle.Exclamation, null);
 			}
 		}
 		/// <summary>
@@ -432,55 +359,45 @@ namespace TRInstall
 		/// </summary>
 		private static string ClearFldrs(string sFldr)
 		{
-			string s;
-			string s2;
+			string sFile;
 			string sLogFile = "";
 			try
 			{
 				string[] asDirs = Directory.GetDirectories(sFldr);
-				int num = 0;
 				// UBound of an empty array is -1, so a folder with no subfolders does not enter
 				// the loop.
-				int num2 = Information.UBound(asDirs, 1);
-				for (int iDir = num; iDir <= num2; iDir++)
+				int iLastDir = Information.UBound(asDirs, 1);
+				for (int iDir = 0; iDir <= iLastDir; iDir++)
 				{
 					string[] asFiles = Directory.GetFiles(asDirs[iDir]);
 					for (int i = 0; i < asFiles.Length; i++)
 					{
-						s2 = asFiles[i];
+						sFile = asFiles[i];
 						try
 						{
-							File.Delete(s2);
+							File.Delete(sFile);
 						}
-						catch (Exception exc)
+						catch (Exception)
 						{
-							ProjectData.SetProjectError(exc);
-							Exception ex = exc;
-							sLogFile = sLogFile + "Could not delete " + s2 + ".\r\n";
-							ProjectData.ClearProjectError();
+							sLogFile = sLogFile + "Could not delete " + sFile + ".\r\n";
 						}
 					}
 					// Recursion clears the children first, so the emptiness check on the next line
 					// can succeed.
 					sLogFile += ClearFldrs(asDirs[iDir]);
-					if (Directory.GetFiles(asDirs[iDir]).Length == 0 & Directory.GetDirectories(asDirs[iDir]).Length == 0)
+					if (Directory.GetFiles(asDirs[iDir]).Length == 0 && Directory.GetDirectories(asDirs[iDir]).Length == 0)
 					{
 						Directory.Delete(asDirs[iDir]);
 					}
 				}
-				s = sLogFile;
+				return sLogFile;
 			}
-			catch (Exception exc2)
+			catch (Exception)
 			{
-				ProjectData.SetProjectError(exc2);
-				Exception ex2 = exc2;
 				// A failure to list or delete stops the rest of this level. The path is logged,
 				// but what was already logged at this level is kept.
-				s = sLogFile + "Could not delete " + sFldr + ".\r\n";
-				ProjectData.ClearProjectError();
+				return sLogFile + "Could not delete " + sFldr + ".\r\n";
 			}
-			
-			return s;
 		}
 	}
 }

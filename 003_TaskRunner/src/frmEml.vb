@@ -1,7 +1,6 @@
 Option Explicit On
 
 Imports System.Windows.Forms
-Imports TRUtils.Utils
 Imports System.Threading
 
 Public Class frmEml

@@ -1,6 +1,5 @@
 Option Strict Off
 Option Explicit On
-Imports TRUtils.clsConstants
 Imports TaskRunner.modMain
 Public Class frmLog
 

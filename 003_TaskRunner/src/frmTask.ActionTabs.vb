@@ -1,10 +1,7 @@
 Imports System.Management
-#Region "Namespaces -- Do not alter or move this section if you use the designer."
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Threading
-
-#End Region
 
 Partial Public Class frmTask
     Inherits System.Windows.Forms.Form

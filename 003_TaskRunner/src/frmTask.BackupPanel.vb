@@ -2,13 +2,6 @@ Imports System.IO, System.Text, System.Data, TaskRunner.modFunc, VB = Microsoft.
 Partial Public Class frmTask
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#Region " Declarations "
-#End Region
-
-#End Region
-
 #Region " Code "
 
 #Region " Browse Buttons Click "

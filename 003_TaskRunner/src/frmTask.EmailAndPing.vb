@@ -1,20 +1,7 @@
-Imports TRUtils.DataGridViewHelper
 Imports System.Threading
 
 Partial Public Class frmTask
     Inherits System.Windows.Forms.Form
-
-#Region "Private Members"
-
-#End Region
-
-#Region "Properties"
-
-#End Region
-
-#Region "Constructor/Destructor"
-
-#End Region
 
 #Region "Event Handlers"
 

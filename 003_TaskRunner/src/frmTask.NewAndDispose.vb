@@ -1,8 +1,3 @@
-Imports TaskRunner.EnumDefs
-Imports TaskRunner.Tsk
-Imports TaskRunner.Trans
-Imports TaskRunner.Globals
-Imports TRUtils.clsUtilities
 Imports TaskRunner.frmMain
 Imports System.Data.SQLite
 

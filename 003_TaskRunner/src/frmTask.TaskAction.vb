@@ -9,9 +9,6 @@ Imports System.Windows.Forms
 Imports System.Drawing.Drawing2D
 Imports System.Runtime.InteropServices
 Imports System.Security.Cryptography
-Imports MM = TaskRunner.modMain
-Imports DB = TaskRunner.modFunc.clsDB
-Imports Mi = TaskRunner.modFunc.clsMisc
 
 #End Region
 
@@ -648,7 +645,7 @@ Partial Public Class frmTask
 	Private Sub BrowseWav(ByVal sender As Object, ByVal e As System.EventArgs) _
 	Handles btnCWav.Click, btnFWav.Click						' Browse for Wav File
 		Dim f, sQ As String									' Function defs.
-		Dim Misc As New Mi
+		Dim Misc As New clsMisc
 
 		If sender Is btnFWav Then
 			sQ = "Wav Files (*.wav)|*.wav"								' Narrow files search result.
@@ -670,8 +667,8 @@ Partial Public Class frmTask
 	''' </summary>
 	''' <returns>True if the email settings are set.</returns>
 	Private Function EmailCheck() As Boolean					' Checks if Email options have been set.
-		Dim DB As New DB
-		Dim Misc As New Mi
+		Dim DB As New clsDB
+		Dim Misc As New clsMisc
 		Dim ht As Hashtable
 
 		Try
@@ -684,7 +681,7 @@ Partial Public Class frmTask
 				"Would you like to setup the Email options now?", _
 				MsgBoxStyle.YesNo + MsgBoxStyle.Question, _
 				Title:=Nothing) = MsgBoxResult.Yes Then						' We ask the user is they want to do something about it.
-					MM.MenuOpt("eml")											' Jumping to email Options via MenuOpt.
+					MenuOpt("eml")											' Jumping to email Options via MenuOpt.
 				End If
 				' False is returned even when the user opens the options menu, so the caller still
 				' resets its check box or selection.
@@ -695,7 +692,7 @@ Partial Public Class frmTask
 				"Would you like to setup the Email options now?", _
 				MsgBoxStyle.YesNo + MsgBoxStyle.Question, _
 				Title:=Nothing) = MsgBoxResult.Yes Then						' We ask the user is they want to do something about it.
-					MM.MenuOpt("eml")											' Jumping to email Options via MenuOpt.
+					MenuOpt("eml")											' Jumping to email Options via MenuOpt.
 				End If
 				Return False												' Exit Returning false.
 			End If
@@ -777,7 +774,7 @@ Partial Public Class frmTask
 	''' </summary>
 	Private Sub roBrws_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles roBrws.Click
 		Dim f, sQ As String									' Function defs.
-		Dim Misc As New Mi
+		Dim Misc As New clsMisc
 
 		Try
 			If roMeth.Text = "Run Executable" Then					' Narrow files search result.

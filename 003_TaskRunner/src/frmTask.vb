@@ -1,8 +1,4 @@
-Imports Telronor.Win32.SysInfo
-Imports TRUtils
 Imports System.Security.Cryptography
-Imports TRUtils.Utilities
-Imports TRUtils.RunnerXML
 Imports System.ServiceProcess
 
 Partial Public Class frmTask

@@ -15,8 +15,8 @@ Public Class FolderBrowser
 
     Public Sub RefreshDisplay()
         Dim nFile As New clsMisc
-        Dim object1 As Object
-        Dim object2 As Object
+        Dim oDrive As Object
+        Dim oFSO As Object
         Dim sPath() As String
         Dim i As Integer
         Dim iDrvType As Integer
@@ -26,32 +26,32 @@ Public Class FolderBrowser
         Try
             Nodes.Clear
 
-            object2 = CreateObject("Scripting.FileSystemObject", "")
+            oFSO = CreateObject("Scripting.FileSystemObject", "")
 
-            For Each object1 In object2.Drives
-                Dim driveName As String = object1.driveletter
+            For Each oDrive In oFSO.Drives
+                Dim driveName As String = oDrive.driveletter
 
                 If (LCase(driveName) = "a") Or (LCase(driveName) = "b") Then
                     'SKIP THE AB::)
                     'I'm not sure by I'm getting AB errors on some systems. Maybe the system hangs at that point? Who cares.
 
                 Else
-                    iDrvType = object1.DriveType
+                    iDrvType = oDrive.DriveType
                     Select Case iDrvType
                         Case 1, 2, 3
                             'Removable, fixed and network drives
                             Dim MyTreeNode As TreeNode
 
-                            If (object1.ShareName IsNot Nothing) And iDrvType = 3 Then
-                                Dim share As String = object1.ShareName.TrimStart("\")
+                            If (oDrive.ShareName IsNot Nothing) And iDrvType = 3 Then
+                                Dim share As String = oDrive.ShareName.TrimStart("\")
                                 MyTreeNode = New TreeNode(share.Substring(InStrRev(share, "\")) & " on " & share.Substring(0, InStrRev(share, "\") - 1) & " (" & driveName & ":)")
                                 Nodes.Add(MyTreeNode)
                                 Fill(MyTreeNode)
                             Else
                                 Try
-                                    Dim dLabel As String = object1.VolumeName
-                                    If Not object1.VolumeName = "" Then
-                                        MyTreeNode = New TreeNode(object1.VolumeName & " (" & driveName & ":)")
+                                    Dim dLabel As String = oDrive.VolumeName
+                                    If Not dLabel = "" Then
+                                        MyTreeNode = New TreeNode(dLabel & " (" & driveName & ":)")
                                     Else
                                         MyTreeNode = New TreeNode("(" & driveName & ":)")
                                     End If
@@ -112,8 +112,8 @@ Public Class FolderBrowser
             MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
-        object2 = Nothing
-        object1 = Nothing
+        oFSO = Nothing
+        oDrive = Nothing
         objNode = Nothing
         objList = Nothing
         nFile.Dispose()

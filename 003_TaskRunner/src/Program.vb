@@ -62,8 +62,7 @@ Module modMain
             Try
                 ' The count includes this running copy, so more than one match means another copy
                 ' is already running.
-                Dim iCnt1 = GetProcessesByName("TRunner").Length
-                If iCnt1 > 1 Then
+                If GetProcessesByName("TRunner").Length > 1 Then
                     MsgBox("An instance of TaskRunner is already running on this machine.", MsgBoxStyle.Information)
                     End
                 End If

@@ -104,7 +104,7 @@ Public Class frmBrws
         lvwBrws.Items.AddRange(DirectCast(alFiles.ToArray(GetType(ListViewItem)), ListViewItem()))
         tmpSort = New clsSort
         tmpSort.Column = 1
-        tmpSort.SortType = SortOrder.Ascending
+        tmpSort.SortType = CompType.csString
         lvwBrws.ListViewItemSorter = tmpSort
         lvwBrws.EndUpdate()
 

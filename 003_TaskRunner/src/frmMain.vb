@@ -304,7 +304,7 @@ LAbort:
                 For iCtr = 0 To dTab.Rows.Count - 1
                     If objTS.TaskExists(dTab.Rows(iCtr)(0)) = False Then    'unless shutdown task is already running
                         ht = CType(objDB.DeSer("Tsk(" & dTab.Rows(iCtr)(0) & ")", "Objs"), Hashtable)
-                        sRT = objTS.GetRunTime(ht, CDate(#5/10/1976#))
+                        sRT = objTS.GetRunTime(ht, #5/10/1976#)
                         ' NextRun is moved on before the task starts, so later ticks in the same
                         ' minute no longer match. Quotes in the name are doubled for the SQL
                         ' literal.
@@ -342,7 +342,7 @@ LAbort:
                         If Format(DateAdd(DateInterval.Minute, CInt(sSS), dSS), sTFmt & " " & sDFmt) = Format(Now, sTFmt & " " & sDFmt) And Not Format(Now, sTFmt & " " & sDFmt) = dTab.Rows(iCnt)(4) Then
                             If objTS.TaskExists(dTab.Rows(iCnt)(0)) = False Then    'unless idle screensaver task is already running
                                 ht = CType(objDB.DeSer("Tsk(" & dTab.Rows(iCnt)(0) & ")", "Objs"), Hashtable)
-                                sRT = objTS.GetRunTime(ht, CDate(#5/10/1976#))
+                                sRT = objTS.GetRunTime(ht, #5/10/1976#)
                                 objDB.RunSQL("UPDATE tblTS SET NextRun='" & sRT & "', Status='Queued.' WHERE LOWER(ItmNm)='" & Replace(LCase(dTab.Rows(iCnt)(0)), "'", "''") & "'", True)
 
                                 objTS.AddTask(dTab.Rows(iCnt)(0), dTab.Rows(iCnt)(1), "by TaskRunner.", ht("chkWait.Checked"))  'create a new thread for the idle screensaver task
@@ -474,7 +474,7 @@ LAbort:
 
         Const WM_HOTKEY = &H312
         Const WM_QUERYENDSESSION As Integer = &H11
-        Const WM_ENDSESSION As Integer = 31
+        Const WM_CANCELMODE As Integer = 31
 
         Try
             If msg.Msg = WM_HOTKEY Then
@@ -492,12 +492,12 @@ LAbort:
 
                     Exit Try
                 Else
-                    'end current user's session
-                    msg2.Msg = WM_ENDSESSION
+                    'cancel the end of the session
+                    msg2.Msg = WM_CANCELMODE
                     MyBase.WndProc(msg2)
 
                     ' Passes the message number 17, not -1.
-                    MenuExit(CInt(msg.Msg))
+                    MenuExit(msg.Msg)
                 End If
             Else
                 MyBase.WndProc(msg)

@@ -238,7 +238,7 @@ Public Class frmSD
 
     Protected Overrides Sub WndProc(ByRef msg As System.Windows.Forms.Message)
         Dim myDB As New modFunc.clsDB
-        Dim msgM31 As Message
+        Dim msgCancel As Message
         Dim myMsc As New modFunc.clsMisc
         Dim ex As Exception
 
@@ -252,8 +252,8 @@ Public Class frmSD
                     MyBase.WndProc(msg)
                     Exit Try
                 End If
-                msgM31.Msg = &H1F
-                MyBase.WndProc(msgM31)
+                msgCancel.Msg = &H1F
+                MyBase.WndProc(msgCancel)
                 MenuExit(msg.Msg)
             Else
                 MyBase.WndProc(msg)

@@ -110,12 +110,12 @@ Public Class frmSch
             ' With an empty list, no sorter is set and iClk stays unchanged.
             If 0 = lvwSch.Items.Count Then Exit Try
             x.Column = e.Column
-            ' Columns 3 and 4 (Next Run-Time, Last Ended) use SortType 2; every other column uses
-            ' SortType 1.
+            ' Columns 3 and 4 (Next Run-Time, Last Ended) sort as dates; every other column sorts
+            ' as text.
             If 3 = e.Column Or 4 = e.Column Then
-                x.SortType = 2
+                x.SortType = CompType.csDate
             Else
-                x.SortType = 1
+                x.SortType = CompType.csString
             End If
             ' Clicking the same column twice in a row sets AltSort and resets iClk, so a third
             ' click sorts the normal way again. For example, column 2 clicked three times gives

@@ -11,55 +11,55 @@ Partial Module modFunc
             Dim db As New clsDB
             Dim logs As New clsMisc
             Dim cls As New clsCryp
-            Dim oboc As Hashtable
-            Dim arr As New ArrayList, wCtl, Obj, Key As Object
+            Dim htObjs As Hashtable
+            Dim arr As New ArrayList, wCtl, Obj As Object
             Try
                 'retrieve our objects
-                oboc = CType(db.DeSer(sName, "Objs"), Hashtable)
-                If oboc IsNot Nothing Then
+                htObjs = CType(db.DeSer(sName, "Objs"), Hashtable)
+                If htObjs IsNot Nothing Then
                     'get all top-level and no-child controls
                     GetControls(fForm.Controls, arr)
                     'loop while there are controls
                     For Each wCtl In arr
                         'return the values of all the textboxes, checkboxes, radiobuttons, datetimepickers, and passwords
                         If TypeOf (wCtl) Is TextBox Then
-                            If oboc(wCtl.Name & ".Text") IsNot Nothing Then
+                            If htObjs(wCtl.Name & ".Text") IsNot Nothing Then
                                 ' TextBox names ending in "Pass" are stored encrypted and
                                 ' decrypted here, so renaming such a box changes whether its value
                                 ' is decrypted.
                                 If Right(CStr(wCtl.Name), 4) = "Pass" Then
-                                    wCtl.Text = cls.Decrypt(oboc(wCtl.Name & ".Text"))
+                                    wCtl.Text = cls.Decrypt(htObjs(wCtl.Name & ".Text"))
                                 Else
-                                    wCtl.Text = oboc(wCtl.Name & ".Text")
+                                    wCtl.Text = htObjs(wCtl.Name & ".Text")
                                 End If
                             End If
                         ElseIf TypeOf (wCtl) Is CheckBox Then
-                            If oboc(wCtl.Name & ".Checked") IsNot Nothing Then wCtl.Checked = oboc(wCtl.Name & ".Checked")
+                            If htObjs(wCtl.Name & ".Checked") IsNot Nothing Then wCtl.Checked = htObjs(wCtl.Name & ".Checked")
                         ElseIf TypeOf (wCtl) Is RadioButton Then
-                            If oboc(wCtl.Name & ".Checked") IsNot Nothing Then wCtl.Checked = oboc(wCtl.Name & ".Checked")
+                            If htObjs(wCtl.Name & ".Checked") IsNot Nothing Then wCtl.Checked = htObjs(wCtl.Name & ".Checked")
                         ElseIf TypeOf (wCtl) Is DateTimePicker Then
-                            If oboc(wCtl.Name & ".Value") IsNot Nothing Then wCtl.Value = oboc(wCtl.Name & ".Value")
+                            If htObjs(wCtl.Name & ".Value") IsNot Nothing Then wCtl.Value = htObjs(wCtl.Name & ".Value")
                         ElseIf TypeOf (wCtl) Is NumericUpDown Then
-                            If oboc(wCtl.Name & ".Text") IsNot Nothing Then wCtl.Text = oboc(wCtl.Name & ".Text")
+                            If htObjs(wCtl.Name & ".Text") IsNot Nothing Then wCtl.Text = htObjs(wCtl.Name & ".Text")
                             'return values of any comboboxes/listboxes
                         ElseIf TypeOf (wCtl) Is ComboBox Then
-                            If oboc(wCtl.Name & ".Items") IsNot Nothing Then
+                            If htObjs(wCtl.Name & ".Items") IsNot Nothing Then
                                 ' Only the search box on frmSrch gets its saved item list back.
                                 ' Other combo boxes keep their designer items and get only their
                                 ' Text.
                                 If fForm.Name = "frmSrch" And wCtl.Name = "cboSrch" Then
                                     wCtl.Items.Clear()
-                                    wCtl.Items.AddRange(oboc(wCtl.Name & ".Items").ToArray)
+                                    wCtl.Items.AddRange(htObjs(wCtl.Name & ".Items").ToArray)
                                 End If
                             End If
                             ' Text is set after the items are reloaded, so the saved entry can
                             ' match an item in the list.
-                            If oboc(wCtl.Name & ".Text") IsNot Nothing Then wCtl.Text = oboc(wCtl.Name & ".Text")
+                            If htObjs(wCtl.Name & ".Text") IsNot Nothing Then wCtl.Text = htObjs(wCtl.Name & ".Text")
                         ElseIf TypeOf (wCtl) Is ListBox Then
-                            If oboc(wCtl.Name & ".Items") IsNot Nothing Then
+                            If htObjs(wCtl.Name & ".Items") IsNot Nothing Then
                                 wCtl.BeginUpdate()
                                 wCtl.Items.Clear()
-                                wCtl.Items.AddRange(oboc(wCtl.Name & ".Items").ToArray)
+                                wCtl.Items.AddRange(htObjs(wCtl.Name & ".Items").ToArray)
                                 wCtl.EndUpdate()
                             End If
                             'return the values of any listview items
@@ -67,10 +67,10 @@ Partial Module modFunc
                             ' These three lists never take their items from the saved table. For
                             ' the TS and EM sets they are filled by the ItemRefresh call below.
                             If wCtl.Name <> "lvwSch" And wCtl.Name <> "lvwEml" And wCtl.Name <> "lvwBrws" Then
-                                If oboc(wCtl.Name & ".Items") IsNot Nothing Then
+                                If htObjs(wCtl.Name & ".Items") IsNot Nothing Then
                                     wCtl.BeginUpdate()
                                     wCtl.Items.Clear()
-                                    wCtl.Items.AddRange(oboc(wCtl.Name & ".Items").ToArray(GetType(ListViewItem)))
+                                    wCtl.Items.AddRange(htObjs(wCtl.Name & ".Items").ToArray(GetType(ListViewItem)))
                                     wCtl.EndUpdate()
                                 End If
                             End If
@@ -79,24 +79,24 @@ Partial Module modFunc
                                 ' The width key includes the column header text, so renaming a
                                 ' header leaves its saved width under the old key. A column with
                                 ' no saved width keeps its own.
-                                If oboc(wCtl.Name & "." & Obj.Text & ".Width") IsNot Nothing Then Obj.Width = oboc(wCtl.Name & "." & Obj.Text & ".Width")
+                                If htObjs(wCtl.Name & "." & Obj.Text & ".Width") IsNot Nothing Then Obj.Width = htObjs(wCtl.Name & "." & Obj.Text & ".Width")
                             Next
                             'restore the previous sort order
-                            If oboc(wCtl.Name & ".ListViewItemSorter") IsNot Nothing Then wCtl.ListViewItemSorter = oboc(wCtl.Name & ".ListViewItemSorter")
+                            If htObjs(wCtl.Name & ".ListViewItemSorter") IsNot Nothing Then wCtl.ListViewItemSorter = htObjs(wCtl.Name & ".ListViewItemSorter")
                         End If
                     Next
                     'return the window position
-                    If oboc.Item(fForm.Name & ".Top") IsNot Nothing Then
+                    If htObjs.Item(fForm.Name & ".Top") IsNot Nothing Then
                         ' Left is read only when Top is present, so both are expected to be saved
                         ' together.
                         fForm.StartPosition = FormStartPosition.Manual
-                        fForm.Top = CType(oboc.Item(fForm.Name & ".Top"), Integer)
-                        fForm.Left = CType(oboc.Item(fForm.Name & ".Left"), Integer)
+                        fForm.Top = CType(htObjs.Item(fForm.Name & ".Top"), Integer)
+                        fForm.Left = CType(htObjs.Item(fForm.Name & ".Left"), Integer)
                         ' Only these three windows restore their size. All others restore only
                         ' their position.
                         If fForm.Name = "frmSch" Or fForm.Name = "frmEml" Or fForm.Name = "frmBrws" Then
-                            fForm.Width = CType(oboc.Item(fForm.Name & ".Width"), Integer)
-                            fForm.Height = CType(oboc.Item(fForm.Name & ".Height"), Integer)
+                            fForm.Width = CType(htObjs.Item(fForm.Name & ".Width"), Integer)
+                            fForm.Height = CType(htObjs.Item(fForm.Name & ".Height"), Integer)
                         End If
                     End If
                 End If
@@ -114,8 +114,8 @@ Partial Module modFunc
                 Throw New Exception("An error occured and your settings may not be fully restored." & vbNewLine & vbNewLine & "Details: " & ex.Message, ex.InnerException)
             End Try
             arr = Nothing
-            wCtl = Nothing : Obj = Nothing : Key = Nothing
-            oboc = Nothing
+            wCtl = Nothing : Obj = Nothing
+            htObjs = Nothing
 
             db.Dispose() : logs.Dispose() : cls.Dispose()
         End Sub
@@ -160,7 +160,6 @@ Partial Module modFunc
         Public Sub DBCreate()
             Dim db As New clsDB, logs As New clsMisc
             Dim dtExists As DataTable
-            Dim ary As String() = {}
             Dim dca() As DataColumn
             Try
                 dtExists = CType(RunSQL("SELECT name FROM sqlite_master WHERE type='table'", False), DataTable)

@@ -182,10 +182,9 @@ nxtRow:
         End Function
 
         Public Sub AddTask(sTask As String, sTskAct As String, sRunType As String, bWait As Boolean)
-            Dim dr As DataRow
             ' The values are positional and must follow the dtTasks column order.
             SyncLock dtTasks
-                dr = dtTasks.Rows.Add(sTask, sTskAct, "", "Queued", -1, "", "", sRunType, Nothing, False, bWait)
+                dtTasks.Rows.Add(sTask, sTskAct, "", "Queued", -1, "", "", sRunType, Nothing, False, bWait)
             End SyncLock
         End Sub
 

@@ -233,9 +233,9 @@ Partial Module modFunc
             If strTime = "" Then
                 'Check if sched. is mult's of minutes/hours
                 If Not (ht("cboSch.Text") = "Daily" And (ht("cboDType.Text") = "Minute(s)" Or ht("cboDType.Text") = "Hour(s)")) Then
-                    Dim clsDateTime As DateTime = Now
+                    Dim datNow As DateTime = Now
                     ' dtpTime.Value must expose Hour and Minute; it is read late-bound.
-                    RTStart = New DateTime(clsDateTime.Year, Now.Month, Now.Day, ht("dtpTime.Value").Hour, ht("dtpTime.Value").Minute, 0)
+                    RTStart = New DateTime(datNow.Year, Now.Month, Now.Day, ht("dtpTime.Value").Hour, ht("dtpTime.Value").Minute, 0)
                 Else
                     ' Minute and hour repeats count from the top of the current hour. For example,
                     ' every 15 minutes at 10:07 gives 10:15.

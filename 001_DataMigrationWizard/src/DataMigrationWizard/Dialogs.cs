@@ -120,7 +120,7 @@ namespace DataMigrationWizard
 			this.newColumn = newColumn;
 			txtName = AddRow("Name:", oldColumn.ColumnName, new TextBox { Text = newColumn.ColumnName });
 			cboType = AddRow("Type:", ((VistaDBType)oldColumn.Type).ToString(), new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList });
-			cboType.Items.AddRange(Array.ConvertAll(Enum.GetNames(typeof(VistaDBType)), n => (object)n));
+			cboType.Items.AddRange(Enum.GetNames(typeof(VistaDBType)));
 			cboType.SelectedItem = ((VistaDBType)newColumn.Type).ToString();
 			nudWidth = AddRow("Width:", oldColumn.Width.ToString(), new NumericUpDown { Maximum = int.MaxValue, Value = Math.Max(0, newColumn.Width) });
 			chkNull = AddRow("Allow nulls:", oldColumn.AllowNull ? "Yes" : "No", new CheckBox { Checked = newColumn.AllowNull });

@@ -100,7 +100,6 @@ namespace VistaDBReader
 			{
 				throw;
 			}
-			return null;
 		}
 
 		private ViewStructure[] GetViewStructure()

@@ -350,7 +350,7 @@ Partial Public Class clsTS
                     .Item("Error") = "Thread was being aborted."
                 End With
             Catch ex As Exception
-                If dr.Item("TskAct") = "Run Executable/Open File" Then
+                If tsk IsNot Nothing AndAlso tsk.Item("cboAct.Text") = "Run Executable/Open File" Then
                     sDisp = "Failed to Run!"
                 Else
                     sDisp = "Error Occured!"
@@ -375,7 +375,7 @@ Partial Public Class clsTS
                 .Item("Error") = "Thread was being aborted."
             End With
         Catch ex As Exception
-            If dr.Item("TskAct") = "Run Executable/Open File" Then
+            If tsk IsNot Nothing AndAlso tsk.Item("cboAct.Text") = "Run Executable/Open File" Then
                 sDisp = "Failed to Run!"
             Else
                 sDisp = "Error Occured!"

@@ -13,7 +13,7 @@ Public Class ActionTests
 
         RunOnDemand(NewTask("Missing", "Run Executable/Open File", "roMeth.Text", "Run Executable", "roFile.Text", "/no/such/program"))
         Assert.Equal("Failed to Run!", TaskRow("Missing")("Status"))
-        Assert.Contains("The Task: ""Missing"" (Action: ""Run Executable/Open File"") failed to run.", LogText("TskSch.log"))
+        Assert.Contains("The Task: ""Missing"" (Action: ""Run: /no/such/program"") failed to run.", LogText("TskSch.log"))
     End Sub
 
     <Fact>

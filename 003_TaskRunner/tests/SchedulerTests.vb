@@ -84,7 +84,7 @@ Public Class SchedulerTests
         Assert.Equal("", row("Status"))
         Assert.StartsWith(Format(Now, sDFmt).Substring(0, 2), CStr(row("LastRun")).Substring(CStr(row("LastRun")).Length - Format(Now, sDFmt).Length))
         Assert.Contains("The Task: ""Touch"" was started manually.", LogText("TskSch.log"))
-        Assert.Contains("The Task: ""Touch"" (Action: ""Run Executable/Open File"") has been run.", LogText("TskSch.log"))
+        Assert.Contains("The Task: ""Touch"" (Action: ""Run: /usr/bin/touch"") has been run.", LogText("TskSch.log"))
     End Sub
 
     <Fact>

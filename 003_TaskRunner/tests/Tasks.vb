@@ -18,12 +18,14 @@ Public Module Tasks
     Public Sub RunOnDemand(ByVal ParamArray hts() As Hashtable)
         Dim db As New clsDB, ts As New clsTS
         For Each ht As Hashtable In hts
-            Dim sName As String = ht("txtName.Text"), sQuoted As String = Replace(sName, "'", "''")
+            Dim sName As String = ht("txtName.Text"), sQuoted As String = Replace(sName, "'", "''"), sAct As String = ht("cboAct.Text")
+            ' The action summary as the task editor's Save stores it in tblTS.ItmAct.
+            If sAct = "Run Executable/Open File" Then sAct = If(ht("roMeth.Text") = "Run Executable", "Run: ", "Open: ") & ht("roFile.Text")
             db.ReSer(ht, "Tsk(" & sName & ")", "Objs")
             db.RunSQL("DELETE FROM tblTS WHERE ItmNm='" & sQuoted & "'", True)
-            db.RunSQL("INSERT INTO tblTS (ItmNm,ItmAct,SchTyp,NextRun,LastRun,Status) VALUES('" & sQuoted & "','" & ht("cboAct.Text") & "','Run On Demand','On Demand','','')", True)
+            db.RunSQL("INSERT INTO tblTS (ItmNm,ItmAct,SchTyp,NextRun,LastRun,Status) VALUES('" & sQuoted & "','" & Replace(sAct, "'", "''") & "','Run On Demand','On Demand','','')", True)
             db.RunSQL("UPDATE tblTS SET NextRun='" & ts.GetRunTime(ht, #5/10/1976#) & "', Status='Queued.' WHERE LOWER(ItmNm)='" & LCase(sQuoted) & "'", True)
-            ts.AddTask(sName, ht("cboAct.Text"), "manually.", ht("chkWait.Checked"))
+            ts.AddTask(sName, sAct, "manually.", ht("chkWait.Checked"))
         Next
         If thrSch Is Nothing Then thrSch = New BGWThread(AddressOf ts.TaskSch) : thrSch.Start()
         If thrTH Is Nothing Then thrTH = New BGWThread(AddressOf ts.TaskHndlr) : thrTH.Start()

@@ -63,7 +63,7 @@ Partial Module modFunc
             cmd.Parameters.AddWithValue("@d", sDisplay) : cmd.Parameters.AddWithValue("@a", sNew)
             cmd.Parameters.AddWithValue("@i", sImg) : cmd.Parameters.AddWithValue("@n", sName)
             db.RunCmd(cmd)
-            If myEml IsNot Nothing Then myEml.ItemRefresh(sName)
+            If myEml IsNot Nothing Then myEml.Invoke(New Action(Of String)(AddressOf myEml.ItemRefresh), sName)
         End Sub
 
         ''' <summary>
